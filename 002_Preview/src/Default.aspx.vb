@@ -1,0 +1,102 @@
+Imports System.IO
+Imports System.Web
+Imports QpackDocGen
+Imports EvlaTro
+
+Partial Class _Default
+    Inherits System.Web.UI.Page
+
+    Protected Sub WriteWaitScr()
+        Response.Write("<p align=""center"" class=""MsoNormal"" dir=""ltr"" style=""DIRECTION: ltr; unicode-bidi: embed; TEXT-ALIGN: center"">")
+        Response.Write("<span style=""FONT-SIZE: 18pt; FONT-FAMILY: Arial"">QPack Document</span></p>")
+        Response.Write("<p align=""center"" class=""MsoNormal"" dir=""ltr"" style=""DIRECTION: ltr; unicode-bidi: embed; TEXT-ALIGN: center"">")
+        Response.Write("<asp:Label ID=""Label1"" runat=""server"" BackColor=""#336699"" BorderStyle=""None""  Height=""3px"" Width=""201px""></asp:Label></p>")
+        Response.Write("<p align=""center"" > &nbsp;</p>")
+        Response.Write("<p align=""center"" class=""MsoNormal"" dir=""ltr"" style=""DIRECTION: ltr; unicode-bidi: embed; TEXT-ALIGN: center"">")
+        Response.Write("<span style=""FONT-SIZE: 13.5pt; COLOR: #3283bb; FONT-FAMILY: Arial"">In Progress</span></p>")
+        Response.Write("<p align=""center"" class=""MsoNormal"" dir=""ltr"" style=""DIRECTION: ltr; unicode-bidi: embed; TEXT-ALIGN: center"">")
+        Response.Write("<img alt=""Processing"" src=""Resources/image002.gif"" ")
+        Response.Write("style=""width: 52px; height: 52px"" /></p>")
+        Response.Write("<p align=""center"" > &nbsp;</p>")
+        Response.Write("<p align=""center"" class=""MsoNormal"" dir=""ltr"" style=""DIRECTION: ltr; unicode-bidi: embed; TEXT-ALIGN: center"">")
+        Response.Write("<span style=""FONT-SIZE: 9pt; COLOR: #333333; FONT-FAMILY: Arial"">The page you requested may take a few moments to</span></p>")
+        Response.Write("<p align=""center"" class=""MsoNormal"" dir=""ltr"" style=""DIRECTION: ltr; unicode-bidi: embed; TEXT-ALIGN: center""> ")
+        Response.Write("<span style=""FONT-SIZE: 9pt; COLOR: #333333; FONT-FAMILY: Arial"">appear. Please wait.</span></p>")
+        Response.Flush()
+
+    End Sub
+
+    Protected Sub Page_Error(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Error
+
+        Dim exc As Exception
+
+        'Get last error from the server
+
+        exc = Server.GetLastError().GetBaseException()
+
+
+
+        'Send information about the error
+
+        Response.Write(("<b>Error Caught in Document Generator</b><hr><br><br>" + ("<b>Error in: </b>" _
+                        + (Server.HtmlEncode(Request.Url.ToString()) + ("<br>" + ("<b>Error Message: </b>" _
+                        + (Server.HtmlEncode(exc.Message.ToString()) + ("<br>" + ("<b>Stack Trace:</b><br>" _
+                        + Server.HtmlEncode(exc.StackTrace.ToString()))))))))))
+
+        'Clear the error
+
+        Server.ClearError()
+
+    End Sub
+
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim DocName As String
+        Dim DocObj As cDocGenMain
+        Dim DocContents As String = ""
+        Dim DocRepoRef As String
+        Dim rID As Integer = 0
+        Dim isOK As Boolean = False
+        DocName = CStr(Now.Hour) + CStr(Now.Minute) + CStr(Now.Second)
+        Dim rRedirectTo As String
+        Dim ck As HttpCookie
+
+        Try
+            ck = New HttpCookie("QPackUserID")
+            Response.Cookies.Remove("QPackUserID")
+            ck.Value = Request("UserID")
+            ck.Expires = DateTime.Now.AddYears(1)
+            Response.Cookies.Add(ck)
+            If Not String.IsNullOrEmpty(Application("file")) Then
+                rRedirectTo = Application("file")
+                Application.Item("file") = String.Empty
+                Response.Redirect(rRedirectTo, True)
+            End If
+
+            DocObj = New cDocGenMain
+
+            If String.IsNullOrEmpty(Request("UserID")) Then Throw New Exception("User id is not valid")
+
+            isOK = Integer.TryParse(Request("UserID").ToString, rID)
+
+            If isOK = False And rID = 0 Then Throw New Exception("User id is not valid")
+
+            Response.AddHeader("Refresh", 1)
+            Application.Item("file") = String.Empty
+            Call WriteWaitScr()
+            Dim id1 As String = ""
+            DocContents = DocObj.GenerateDoc(rID, id1).ToString
+
+            If Directory.Exists(Request.PhysicalApplicationPath + "\Users\" & id1) = False Then
+                Directory.CreateDirectory(Request.PhysicalApplicationPath + "\Users\" & id1)
+            End If
+            File.WriteAllText(Request.PhysicalApplicationPath + "\Users\" & id1 + "\QPackDoc" + DocName + ".Html", DocContents.ToString, System.Text.Encoding.UTF8)
+            Application.Item("file") = "Users\" & id1 & "\QPackDoc" + DocName + ".Html"
+
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Sub
+
+
+End Class
