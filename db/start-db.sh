@@ -7,12 +7,12 @@ param() { sed -n "s/.*Name=\"$1\" Value=\"\([^\"]*\)\".*/\1/p" "$root/qpack.xml"
 db=$(param DB); user=$(param User); pass=$(param Pass)
 ver=$(ls /usr/lib/postgresql | sort -n | tail -1)
 pg_lsclusters -h | grep -q "^$ver main" || pg_createcluster "$ver" main >/dev/null
-pg_ctlcluster "$ver" main start 2>/dev/null || true
+pg_ctlcluster "$ver" main start >/dev/null 2>&1 || true
 as_pg() { su postgres -c "psql -v ON_ERROR_STOP=1 -q $*"; }
 as_pg "-tc \"select 1 from pg_roles where rolname='$user'\"" | grep -q 1 ||
   as_pg "-c \"create role $user login password '$pass'\""
 as_pg "-tc \"select 1 from pg_database where datname='$db'\"" | grep -q 1 ||
   as_pg "-c \"create database $db owner $user\""
 export PGPASSWORD=$pass PGOPTIONS="-c client_min_messages=warning"
-cat "$root/stubs/sqlserver.sql" "$root/db/schema.sql" |
+cat "$root/db/schema.sql" "$root/stubs/sqlserver.sql" |
   psql -v ON_ERROR_STOP=1 -q -h localhost -U "$user" -d "$db" >/dev/null

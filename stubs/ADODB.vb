@@ -120,7 +120,9 @@ Namespace ADODB
                                     n += 1
                                     name = reader.GetName(i) & "_" & n
                                 End While
-                                table.Columns.Add(name, reader.GetFieldType(i))
+                                ' A void result, as a function of no value returns, is typed DBNull.
+                                Dim type As Type = reader.GetFieldType(i)
+                                table.Columns.Add(name, If(type Is GetType(DBNull), GetType(Object), type))
                             Next
                             Dim values(reader.FieldCount - 1) As Object
                             While reader.Read()

@@ -4,6 +4,8 @@
 -- isnull(a, b): b where a is null.
 create or replace function isnull(anyelement, anyelement) returns anyelement
   language sql immutable as 'select coalesce($1, $2)';
+create or replace function isnull(text, text) returns text
+  language sql immutable as 'select coalesce($1, $2)';
 
 -- text + text concatenates, as SQL Server's + does for strings.
 drop operator if exists + (text, text);

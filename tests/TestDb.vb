@@ -8,7 +8,7 @@ Public Module TestDb
 
     Private Function LoadSettings() As XmlDocument
         Dim doc As New XmlDocument
-        doc.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "qpack.xml"))
+        doc.Load(IO.Path.Combine(IO.Directory.GetParent(AppDomain.CurrentDomain.BaseDirectory).Parent.FullName, "qpack.xml"))
         Return doc
     End Function
 

@@ -110,7 +110,7 @@ End Function
 ''' A missing or unparseable date becomes Today, or Now when bTime is set, so callers never get an
 ''' empty date.
 ''' </summary>
-Public Function HandleNullDate(ByVal StrVar, Optional ByVal bTime As Boolean = False) As Date
+Public Function HandleNullDate(ByVal StrVar As Object, Optional ByVal bTime As Boolean = False) As Date
 
     If IsDBNull(StrVar) Or StrVar Is Nothing Then
         If bTime Then

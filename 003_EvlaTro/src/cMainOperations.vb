@@ -190,9 +190,9 @@ PROC_ERR:
             If arrObjData(i) <> "" Then
                 arrDetailsData = Split(arrObjData(i), "|+SP|") 'fieldname + fieldvalue
                 If UBound(arrDetailsData) > 1 Then
-                    fillXML = fillXML & "<" & tag & " Name=""" & arrDetailsData(0) & """ Value=""" & Replace(arrDetailsData(1), "'", "''") & """><![CDATA[" & Replace(arrDetailsData(2), "'", "''") & "]]> </" & tag & ">"
+                    fillXML = fillXML & "<" & tag & " Name=""" & arrDetailsData(0) & """ Value=""" & System.Security.SecurityElement.Escape(arrDetailsData(1)) & """><![CDATA[" & arrDetailsData(2) & "]]> </" & tag & ">"
                 Else
-                    fillXML = fillXML & "<" & tag & " Name=""" & arrDetailsData(0) & """ Value=""" & Replace(arrDetailsData(1), "'", "''") & """ />"
+                    fillXML = fillXML & "<" & tag & " Name=""" & arrDetailsData(0) & """ Value=""" & System.Security.SecurityElement.Escape(arrDetailsData(1)) & """ />"
                 End If
             End If
         Next i
@@ -284,9 +284,9 @@ PROC_ERR:
         For i = 0 To rs.Fields.Count - 1
             If UCase(rs.Fields(i).Name.ToString) = UCase("Obj_name") Or _
                 UCase(rs.Fields(i).Name.ToString) = UCase("obj_description") Then
-                FieldData = "<Field Name=""" & rs.Fields(i).Name.ToString & """ Value=""""><![CDATA[" & Replace(rs.Fields(i).Value.ToString, "'", "''") & "]]></Field>"
+                FieldData = "<Field Name=""" & rs.Fields(i).Name.ToString & """ Value=""""><![CDATA[" & rs.Fields(i).Value.ToString & "]]></Field>"
             Else
-                FieldData = "<Field Name=""" & rs.Fields(i).Name.ToString & """ Value=""" & Replace(rs.Fields(i).Value.ToString, "'", "''") & """ />"
+                FieldData = "<Field Name=""" & rs.Fields(i).Name.ToString & """ Value=""" & System.Security.SecurityElement.Escape(rs.Fields(i).Value.ToString) & """ />"
             End If
             If InStr(sXml, "<Field Name=""" & rs.Fields(i).Name.ToString & """", CompareMethod.Text) = 0 Then
                 sRes = sRes & FieldData
@@ -336,7 +336,7 @@ PROC_ERR:
 
         Select Case eOperation_Type
 
-            Case Main_Operation_Type.Main_Operation_Save
+            Case Main_Operation_Type.Save
 
                 sResult = Save_Object(sXML)
 
@@ -350,7 +350,7 @@ PROC_ERR:
                     GoTo PROC_ERR
                 End If
 
-            Case Main_Operation_Type.Main_Operation_Lock
+            Case Main_Operation_Type.Lock
 
                 Dim ObjectManagement As New cObjectManagement
 
@@ -360,7 +360,7 @@ PROC_ERR:
                     GoTo PROC_ERR
                 End If
 
-            Case Main_Operation_Type.Main_Operation_Unlock
+            Case Main_Operation_Type.UnLock
 
                 sResult = Unlock_Object(sXML)
 
@@ -656,7 +656,7 @@ PROC_EXIT:
         If oErr.getNoOfErr > 0 Then
             GoTo PROC_ERR
         End If
-        If CInt(sErrDesc) <> vo.Updated_by Then
+        If CInt(sErrDesc) <> oParams.gUserLoggedInID Then
             If CInt(sErrDesc) = -999 Then
                 sErrDesc = "This item is already deleted by another user."
             Else

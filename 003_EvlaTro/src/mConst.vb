@@ -651,13 +651,13 @@ Module mConst
             ' Each entry reads the same index four times, and two line breaks follow the class
             ' name.
             sText = sText & iErrCount & "/" & oErr.getNoOfErr & "# Error Caught in " & _
-                oErr.ReadNextErr(iErrCount).mClassName() & _
+                oErr.ReadNextErr(iErrCount).mClassName & _
                 vbCrLf & vbCrLf & " Error in: " & _
-                oErr.ReadNextErr(iErrCount).mMethodName() & _
+                oErr.ReadNextErr(iErrCount).mMethodName & _
                 vbCrLf & " Error Description:" & _
-                oErr.ReadNextErr(iErrCount).mDescription() & _
+                oErr.ReadNextErr(iErrCount).mDescription & _
                 vbCrLf & " Error Message: " & _
-                oErr.ReadNextErr(iErrCount).mUserDesc() & _
+                oErr.ReadNextErr(iErrCount).mUserDesc & _
                 vbCrLf
         Next
         Return sText
