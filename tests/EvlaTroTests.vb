@@ -9,13 +9,7 @@ Imports Xunit
 Public Class EvlaTroTests
 
     Public Sub New()
-        TestDb.Exec("delete from objects", "delete from object_temp", "delete from objects_ver_view", "delete from sys_history",
-                    "delete from users", "delete from project_version", "delete from obj_type", "delete from obj_type_tabs",
-                    "insert into obj_type (obj_type) values ('PRD'), ('MR')",
-                    "insert into obj_type_tabs (obj_type, tab_name, tab_order) values ('PRD', 'General', 1), ('MR', 'General', 1)",
-                    "insert into users (id, user_name) values (5, 'alice'), (6, 'bob')",
-                    "insert into project_version (version_id, project_id, ver_major, ver_minor) values (1, 1, 1, 0)",
-                    "insert into objects (id, project_id, obj_key, obj_type, obj_name, obj_description, obj_status, obj_version) values " &
+        TestDb.BaseData("insert into objects (id, project_id, obj_key, obj_type, obj_name, obj_description, obj_status, obj_version) values " &
                     "(9, 1, 'PRD-9', 'PRD', 'Root', '', 'NEW', 1), (10, 1, 'MR-10', 'MR', 'Login', 'old text', 'NEW', 1)",
                     "insert into objects_ver_view (id, view_version, original_id, parent_original_id, action_type) values " &
                     "(9, 1, 9, 9, 'FILL'), (10, 1, 10, 9, 'FILL')")

@@ -43,4 +43,16 @@ Public Module TestDb
         Scalar = If(rs.EOF, Nothing, rs.Fields(0).Value)
         conn.Close()
     End Function
+    ''' <summary>
+    ''' Empties the tables and loads what every test stands on: project 1 with version 1 (1.0),
+    ''' users 5 (alice), 6 (bob) and 7 (carol), the object types and their status values.
+    ''' </summary>
+    Public Sub BaseData(ByVal ParamArray more() As String)
+        Exec({"do $$ declare t text; begin for t in select tablename from pg_tables where schemaname = 'public' loop execute 'truncate ' || t; end loop; end $$",
+              "insert into project_version (version_id, project_id, ver_major, ver_minor) values (1, 1, 1, 0)",
+              "insert into users (id, user_name) values (5, 'alice'), (6, 'bob'), (7, 'carol')",
+              "insert into obj_type (obj_type, ref_status, ref_category) values ('PROJECT', '', ''), ('PRD', '', ''), ('MR', '', ''), ('DEFECT', '', ''), ('REQ', 'REF_REQ_STATUS', 'REF_REQ_CAT')",
+              "insert into obj_type_tabs (obj_type, tab_name, tab_order) values ('PRD', 'General', 1), ('MR', 'General', 1), ('REQ', 'General', 1)",
+              "insert into sys_ref_values (table_code, code, description) values ('REF_REQ_STATUS', 'NEW', 'New'), ('REF_REQ_STATUS', 'DONE', 'Done'), ('REF_REQ_CAT', 'FUNC', 'Functional')"}.Concat(more).ToArray())
+    End Sub
 End Module

@@ -551,7 +551,7 @@ Handler:
 
     End Function
 
-    Public Function Get_USERS_By_Name(ByRef oErr As InfraStructure.cErr, ByRef oConn As ADODB.Connection, ByVal sUserName As Boolean) As Integer
+    Public Function Get_USERS_By_Name(ByRef oErr As InfraStructure.cErr, ByRef oConn As ADODB.Connection, ByVal sUserName As String) As Integer
         On Error GoTo Handler
         Dim oRS As ADODB.Recordset   'data set
         Dim sSql As String

@@ -458,7 +458,7 @@ Partial Friend Class cDataLayer
                                 If i > 1 Then
                                     sFldsHist &= " OR "
                                 End If
-                                sFldsHist = sFldsHist & "UserChangedBy=" & Get_USERS_By_Name(oErr, oConn, CBool(oXMLElement.selectSingleNode("Search[@ID='" & i & "']/.").text))
+                                sFldsHist = sFldsHist & "UserChangedBy=" & Get_USERS_By_Name(oErr, oConn, oXMLElement.selectSingleNode("Search[@ID='" & i & "']/.").text)
                             Next
                             sFldsHist = sFldsHist & "))"
                         End If

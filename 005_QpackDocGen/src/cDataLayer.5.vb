@@ -468,14 +468,4 @@ ErrHandler:
         End If
         Return sUpper
     End Function
-
-    Private Function SqlIdList(ByVal sIDs As String) As String
-        Dim nID As Long
-        For Each sID As String In Split(sIDs, ",")
-            If Not Long.TryParse(Trim(sID), nID) Then
-                Err.Raise(5, CLASS_NAME, "Invalid ID list: " & sIDs)
-            End If
-        Next
-        Return sIDs
-    End Function
 End Class

@@ -129,6 +129,7 @@ Partial Friend Class cDataLayer
                 "User_Prefix=Case T.User_Prefix WHEN '' THEN D.Defect_key ELSE T.User_Prefix + '-' + CAST(D.ID AS Varchar) END , " & _
                 "Reported_In_Test=(select distinct OS.Obj_name from OBJECTS OS,TEST_RUN_STEPS TRS Where D.ID=TRS.Defect_id And TRS.Test_case_id=OS.ID), " & _
                 "Reported_In_Test_Ind=case when (select count(TRS.Defect_id) from TEST_RUN_STEPS TRS Where D.ID=TRS.Defect_id )=0 then 'No' else 'Yes' end " & _
+                ",D.CS15 as Relations " & _
                 "FROM DEFECTS D  " & _
                 "inner join DEFECTS_VER_VIEW DV ON DV.ID=D.ID " & _
                 " INNER JOIN OBJECTS O ON DV.Obj_id=O.ID " & _
@@ -139,8 +140,6 @@ Partial Friend Class cDataLayer
                 " left outer join USERS U3 ON U3.ID=D.Updated_by " & _
                 " left outer join PROJECT_VERSION P ON D.reported_view=P.version_id " & _
                 " WHERE (D.ID > -1)  "
-
-        sSQO &= ",D.CS15 as Relations"
 
         ' Opens a subquery that stays open until the closing parenthesis appended after the field
         ' loop. Conditions added to sSQL, such as Show Descendents, run inside it, so their O
@@ -379,7 +378,7 @@ Partial Friend Class cDataLayer
 
                             For i = 1 To CShort(Fld.selectNodes("Search").length)
                                 If i > 1 Then sView = sView & " OR "
-                                sView = sView & "UserChangedBy=" & Get_USERS_By_Name(oErr, oConn, CBool(Fld.selectSingleNode("Search[@ID='" & i & "']/.").text))
+                                sView = sView & "UserChangedBy=" & Get_USERS_By_Name(oErr, oConn, Fld.selectSingleNode("Search[@ID='" & i & "']/.").text)
                             Next
                             sView = sView & "))"
                         End If

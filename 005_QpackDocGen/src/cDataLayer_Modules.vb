@@ -290,7 +290,7 @@ Handler:
                                 If oErr.getNoOfErr > 0 Then GoTo Handler
                                 sFieldName = xmlNodeIterator.selectSingleNode(sTempGroup & "Search[@ID='" & iSearchGroupsCount & "']/@FieldName").text
                                 If iSearchGroupsCount > 1 Then SQL = SQL & " " & ToSqlCondition(sCondition) & " "
-                                SQL = SQL & oFuncs.Get_Filter_Value_For_ExecHistory(oErr, oConn, sVerField, sOperator, sValue, sItemName, sFieldName, "", True)
+                                SQL = SQL & oFuncs.Get_Filter_Value_For_ExecHistory(oErr, oConn, verView, sVerField, sOperator, sValue, sItemName, sFieldName, True)
                                 If oErr.getNoOfErr > 0 Then GoTo Handler
 
                                 If sItemName = "Run Parameters" Then

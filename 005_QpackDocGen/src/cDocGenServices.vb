@@ -381,7 +381,9 @@ Err_Renamed:
             If oErr.getNoOfErr > 0 Then GoTo Err_Renamed
 
 
+            If oConn.State = ADODB.ObjectStateEnum.adStateClosed Then oConn.Open()
             objTypeArr = objITemp.GetObjType(oErr, oConn)
+            oConn.Close()
             If oErr.getNoOfErr > 0 Then GoTo Err_Renamed
         End If
 
@@ -394,7 +396,7 @@ Err_Renamed:
 
             tmp = Split(MainOrder, ",")
 
-            If rsNodes Is Nothing Or rsNodes.RecordCount = 0 Then
+            If rsNodes Is Nothing OrElse rsNodes.RecordCount = 0 Then
                 Err.Description = "No found any data (Ver: " & lVersion & " SourceID: " & lRootObjID & " LimitLevel: " & lNodeLimitLevel & ")"
                 Err.Number = 1
             Else
@@ -420,7 +422,7 @@ Err_Renamed:
                     rsNodes.Filter = "ID=" & treeRootValue2
 
                     If rsNodes.RecordCount > 0 Then
-                        tmpStr.Add(ObjType & "/.\" & Set_Description_Filters(oErr, rsNodes.Fields.Item("obj_description").Value, lVersion, False) & "/\" & rsNodes.Fields.Item("obj_name").Value & "/\" & rsNodes.Fields.Item("obj_key").Value & "/\" & rsNodes.Fields.Item("parent_original_id").Value & "/\" & rsNodes.Fields.Item("id").Value & "/\" & rsNodes.Fields.Item("obj_version").Value)
+                        tmpStr.Add(ObjType & "/.\" & Set_Description_Filters(oErr, HandleNullVar(oErr, rsNodes.Fields.Item("obj_description").Value), lVersion, False) & "/\" & rsNodes.Fields.Item("obj_name").Value & "/\" & rsNodes.Fields.Item("obj_key").Value & "/\" & rsNodes.Fields.Item("parent_original_id").Value & "/\" & rsNodes.Fields.Item("id").Value & "/\" & rsNodes.Fields.Item("obj_version").Value)
                     End If
                 Next
 
@@ -516,7 +518,7 @@ Err_Renamed:
             Preview = oXML.getXMLParams(oErr, "SectionParams", "Preview", "", index)
             If oErr.getNoOfErr > 0 Then GoTo Err_Renamed
         Else
-            writeHTML(headerStr, , objHTMLConst.get_Header(1))
+            writeHTML(headerStr, , objHTMLConst.Header(1))
 
             DocHTMLIndex = DocHTMLIndex & "<ul >" & vbCrLf
             DocHTMLIndex = DocHTMLIndex & headerStr & vbCrLf
@@ -578,9 +580,9 @@ Err_Renamed:
 
             ElseIf itemLevel < current_abstract_level Then
                 For j = 1 To current_abstract_level - itemLevel
-                    numbering = Mid(numbering, 1, Len(numbering) - Len(current_type_order & "."))
+                    numbering = Left(numbering, InStrRev(numbering, ".", Len(numbering) - 1))
                 Next j
-                item_lvl_string = Mid(numbering, Len(numbering) - 1)
+                item_lvl_string = Mid(numbering, InStrRev(numbering, ".", Len(numbering) - 1) + 1)
                 item_lvl_string = Replace(item_lvl_string, ".", "")
                 tmp2 = CInt(item_lvl_string)
                 numbering = Mid(numbering, 1, Len(numbering) - Len(item_lvl_string & "."))

@@ -1516,35 +1516,35 @@ ErrHandlerNORS:
 
         ' get the grid of the module
         Select Case sFilterType
-            Case eFilterType.ActionItems, eFilterType.CRs, eFilterType.Requirements, eFilterType.Risks, eFilterType.Items, eFilterType.TestCases
+            Case gOrcaFilterTypes.Filter_AI, gOrcaFilterTypes.Filter_CR, gOrcaFilterTypes.Filter_Req, gOrcaFilterTypes.Filter_Risk, gOrcaFilterTypes.Filter_Search, gOrcaFilterTypes.Filter_TestCase
                 sFormName = "frmSMSearch"
                 sGridID = "grdObjects"
-            Case eFilterType.Defects, eFilterType.DefectsHistory
+            Case gOrcaFilterTypes.Filter_Defects, gOrcaFilterTypes.Filter_Defects_Body
                 sFormName = "Main"
                 sGridID = "grdDefects"
-            Case eFilterType.ExecHistory
+            Case gOrcaFilterTypes.Filter_ExecHistory
                 sFormName = "ctlExecHistoryFilter"
                 sGridID = "grdExec"
-            Case eFilterType.MRs
+            Case gOrcaFilterTypes.Filter_MR
                 sFormName = "Main"
                 sGridID = "grdMRs"
         End Select
 
         ' get the item type of the module
         Select Case sFilterType
-            Case eFilterType.ActionItems
+            Case gOrcaFilterTypes.Filter_AI
                 sItemType = "ACTION_ITEM"
-            Case eFilterType.CRs
+            Case gOrcaFilterTypes.Filter_CR
                 sItemType = "CR"
-            Case eFilterType.Requirements
+            Case gOrcaFilterTypes.Filter_Req
                 sItemType = "REQ"
-            Case eFilterType.Risks
+            Case gOrcaFilterTypes.Filter_Risk
                 sItemType = "RISK"
-            Case eFilterType.TestCases
+            Case gOrcaFilterTypes.Filter_TestCase
                 sItemType = "T_CASE"
-            Case eFilterType.Defects, eFilterType.DefectsHistory
+            Case gOrcaFilterTypes.Filter_Defects, gOrcaFilterTypes.Filter_Defects_Body
                 sItemType = "DEFECT"
-            Case eFilterType.MRs
+            Case gOrcaFilterTypes.Filter_MR
                 sItemType = "MR"
         End Select
 
@@ -1647,7 +1647,7 @@ ErrHandlerNORS:
         End While
 
         Select Case sFilterType
-            Case eFilterType.ExecHistory
+            Case gOrcaFilterTypes.Filter_ExecHistory
                 On Error Resume Next
                 Select Case iExecLevel
                     Case 0
@@ -2153,7 +2153,7 @@ ErrHandler:
                             If oErr.getNoOfErr > 0 Then GoTo ErrHandler
                             sSearchField = Node.selectSingleNode(sRuleStr & "Search[@ID='" & lFilter & "']/@FieldName").text
                             If lFilter > 1 Then sQryExcludeRun = sQryExcludeRun & Get_Logical_Action(sFilterValues)
-                            sQryExcludeRun = sQryExcludeRun & Get_Filter_Value_For_ExecHistory(oErr, CObj(""), sOperator, sValue, sFieldName, sSearchField, False)
+                            sQryExcludeRun = sQryExcludeRun & Get_Filter_Value_For_ExecHistory(oErr, oConn, lVerView, CObj(""), sOperator, sValue, sFieldName, sSearchField, False)
                             If oErr.getNoOfErr > 0 Then GoTo ErrHandler
                         Next lFilter
                         sQryExcludeRun = sQryExcludeRun & ")"

@@ -201,7 +201,7 @@ Public Class gFunctions
                 sHTMLTitle &= "</TR>"
                 If InStr(sHTMLTitle, "colspan", vbTextCompare) = 0 Then sHTMLTitle = ""
                 On Error GoTo ErrHandler
-                strHtmlTable &= sHTMLTitle & strTmpTitle
+                strHtmlTable &= sHTMLTitle & "<TR>" & strTmpTitle
                 strHtmlTable &= "</TR>"
 
                 Dim sItemType As String

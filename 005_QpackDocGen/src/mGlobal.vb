@@ -204,7 +204,7 @@ L0:
     '*        Function HandleNullVar - Purpose :             *
     '*                change null value to empty value       *
     '*********************************************************
-    Public Function HandleNullVar(ByRef oErr As cErr, ByVal StrVar) As String
+    Public Function HandleNullVar(ByRef oErr As cErr, ByVal StrVar As Object) As String
         On Error GoTo L0
         If IsDBNull(StrVar) Then
             HandleNullVar = ""
@@ -226,7 +226,7 @@ L0:
     '*        Function HandleNullNum - Purpose :             *
     '*                change null value to zero value        *
     '*********************************************************
-    Public Function HandleNullNum(ByRef oErr As cErr, ByVal StrVar) As Object
+    Public Function HandleNullNum(ByRef oErr As cErr, ByVal StrVar As Object) As Object
         On Error GoTo L0
         ' OrElse keeps CStr from running on DBNull. A non-empty value is returned as given, not
         ' converted to a number.
@@ -333,7 +333,7 @@ L0:
     '*        Function HandleNullDate - Purpose :             *
     '*                change null date to today date         *
     '*********************************************************
-    Public Function HandleNullDate(ByRef oErr As cErr, ByVal StrVar, Optional ByVal dateAndTime_Renamed As Boolean = False) As String
+    Public Function HandleNullDate(ByRef oErr As cErr, ByVal StrVar As Object, Optional ByVal dateAndTime_Renamed As Boolean = False) As String
         On Error GoTo L0
         If IsDBNull(StrVar) Then
             If Not dateAndTime_Renamed Then
@@ -422,7 +422,7 @@ L0:
             Err.Description = "No Initialization XML file found!"
             GoTo L1
         End If
-        oConn = oConnection.GetConn(gDb_name, gDb_user, gDb_pwd, gServer_name, "SQLSERVER", , "ADO", oErr)
+        oConn = oConnection.GetConn(gDb_name, gDb_user, gDb_pwd, gServer_name, "SQLSERVER", "", "ADO", oErr)
         ' Stops before Open if GetConn failed or logged an error.
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             GoTo L1
