@@ -241,3 +241,7 @@ create table item_data (
   is_custom int default 0
 );
 create table sys_ref_tables (table_name varchar(50), description varchar(255));
+
+-- Which object types an entity holds, and the users' saved definitions.
+create table obj_type_constraint (entity_id int, objtype_parent varchar(20), objtype_child varchar(20));
+create table sys_definitions (id serial primary key, user_id int, project_id int, version_id int, code_id int, value varchar(255));
