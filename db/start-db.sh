@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts the local PostgreSQL cluster and loads SQL Server's dialect (stubs/sqlserver.sql) and the
 # schema (db/schema.sql) into the database that qpack.xml names, as the role it names.
+# With --sample it loads db/sample.sql too, a small product to try the programs with.
 set -euo pipefail
 root=$(cd "$(dirname "$0")/.." && pwd)
 param() { sed -n "s/.*Name=\"$1\" Value=\"\([^\"]*\)\".*/\1/p" "$root/qpack.xml" | head -1; }
@@ -14,5 +15,6 @@ as_pg "-tc \"select 1 from pg_roles where rolname='$user'\"" | grep -q 1 ||
 as_pg "-tc \"select 1 from pg_database where datname='$db'\"" | grep -q 1 ||
   as_pg "-c \"create database $db owner $user\""
 export PGPASSWORD=$pass PGOPTIONS="-c client_min_messages=warning"
-cat "$root/db/schema.sql" "$root/stubs/sqlserver.sql" |
+sample=; [ "${1:-}" = --sample ] && sample=$root/db/sample.sql
+cat "$root/db/schema.sql" "$root/stubs/sqlserver.sql" $sample |
   psql -v ON_ERROR_STOP=1 -q -h localhost -U "$user" -d "$db" >/dev/null

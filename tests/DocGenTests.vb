@@ -21,6 +21,10 @@ Public Class DocGenTests
         "</DocGen>"
 
     Public Sub New()
+        LoadData()
+    End Sub
+
+    Public Shared Sub LoadData()
         TestDb.BaseData("update users set user_preview = '" & DocXml.Replace("'", "''") & "' where id = 7",
                     "insert into filters (id, project_id, filter_name, filter_type, filter_xml) values (31, 1, 'Open items', 0, '<Filter></Filter>')",
                     "insert into objects (id, project_id, obj_key, obj_type, obj_name, obj_description, obj_status, obj_version, obj_order) values " &

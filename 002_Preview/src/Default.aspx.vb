@@ -3,7 +3,7 @@ Imports System.Web
 Imports QpackDocGen
 Imports EvlaTro
 
-Partial Class _Default
+Partial Public Class _Default
     Inherits System.Web.UI.Page
 
     Protected Sub WriteWaitScr()

@@ -2,6 +2,13 @@ Imports EvlaTro
 
 Public Class HandleObject : Inherits System.Web.UI.Page
 
+    ' Page_Load is wired with Handles, and the .ashx directive can't turn AutoEventWireup off.
+    Protected Overrides ReadOnly Property SupportAutoEvents As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         On Error Resume Next
         Response.Expires = -1000
@@ -16,17 +23,21 @@ Public Class HandleObject : Inherits System.Web.UI.Page
         Dim i As Integer = 0
         Dim Cnt As Integer = 0
         Dim Sec As String = ""
+        Dim Trace As String = ""
 
         Select Case Request.Headers("action")
             Case "Status"
+                Lock = objQpack.isObjectLock(uID, DocID)
                 Response.Write(Lock & "|" & DocGuid)
 
             Case "Lock"
+                Lock = objQpack.LockObject(DocID, uID, Trace)
                 Response.Write(Lock)
 
             Case "GetField"
                 Dim rValue As String = ""
                 Dim rFieldName As String = Request.Headers("Field")
+                rValue = objQpack.getField(DocID, rFieldName)
                 Response.Write(Lock & "|" & rValue)
 
             Case "Save"
@@ -35,6 +46,7 @@ Public Class HandleObject : Inherits System.Web.UI.Page
                 For i = 0 To Fields
                     Sec = Sec & "!!N$ew_Sp$lit!!" & Request.Headers("Field" & i)
                 Next
+                Lock = objQpack.SaveObject(DocID, uID, Sec)
                 Response.Write(Lock)
 
             Case "Unlock"
@@ -42,6 +54,7 @@ Public Class HandleObject : Inherits System.Web.UI.Page
                 For i = 0 To Fields
                     Sec = Sec & "!!N$ew_Sp$lit!!" & Request.Headers("Field" & i)
                 Next
+                Lock = objQpack.Unlock(DocID, uID, Sec, Trace)
                 Response.Write(Lock)
 
             Case "UserID"
