@@ -36,7 +36,6 @@ error_log $run/error.log;
 events {}
 http {
   include /etc/nginx/mime.types;
-  types { text/html Html; }
   access_log off;
   client_body_temp_path $run/body;
   fastcgi_temp_path $run/fastcgi;
@@ -47,6 +46,7 @@ http {
     listen 127.0.0.1:$port;
     root $root/$site;
     location = /tiny/jscripts/tiny_mce/tiny_mce.js { alias $root/stubs/tiny_mce.js; }
+    location = /handler.js { alias $root/002_Preview/src/handler.js; }
     location ~ ^/(bin|obj)/ { deny all; }
     location ~ \.(aspx|ashx|asmx)(/|\$) {
       fastcgi_pass unix:$run/fcgi.sock;

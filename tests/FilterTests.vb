@@ -7,6 +7,10 @@ Imports Xunit
 Public Class FilterTests
 
     Public Sub New()
+        LoadData()
+    End Sub
+
+    Public Shared Sub LoadData()
         TestDb.BaseData("insert into objects (id, project_id, obj_key, obj_type, obj_name, obj_status, obj_category, obj_version) values " &
                     "(1, 1, 'PROJECT-1', 'PROJECT', 'Shop', 'NEW', '', 1), (40, 1, 'REQ-40', 'REQ', 'Cart', 'NEW', 'FUNC', 1), (41, 1, 'REQ-41', 'REQ', 'Pay', 'DONE', 'FUNC', 1)",
                     "insert into objects_ver_view (id, view_version, original_id, parent_original_id, action_type) values " &

@@ -41,14 +41,15 @@ Public Class HandleObject
         strNewText = ""
         lngT = 0
 
-        lngUserID = 0
         lngT = 0
         strT = ""
         Select Case Request.Headers.Item("action")
             Case "Status"
+                blnT = oQPack.isObjectLock(lngUserID, lngID)
                 Response.Write(blnT & "|" & strNewText)
 
             Case "Lock"
+                blnT = oQPack.LockObject(lngID, lngUserID, strNewText)
                 Response.Write(blnT)
 
             Case "GetField"
@@ -56,6 +57,7 @@ Public Class HandleObject
                 Dim strReturn As String
                 strReturn = ""
                 strField = Request.Headers.Item("Field")
+                strReturn = oQPack.getField(lngID, strField)
                 Response.Write(blnT & "|" & strReturn)
 
             Case "Save"
@@ -65,6 +67,7 @@ Public Class HandleObject
                 For lngT = 0 To lngFields
                     strT = strT & "!!N$ew_Sp$lit!!" & Request.Headers.Item("Field" & lngT)
                 Next
+                blnT = oQPack.SaveObject(lngID, lngUserID, strT)
                 Response.Write(blnT)
 
             Case "Unlock"
@@ -74,6 +77,7 @@ Public Class HandleObject
                 For lngT = 0 To lngFields
                     strT = strT & "!!N$ew_Sp$lit!!" & Request.Headers.Item("Field" & lngT)
                 Next
+                blnT = oQPack.Unlock(lngID, lngUserID, strT, strNewText)
                 Response.Write(blnT)
 
             Case "UserID"
