@@ -21,3 +21,5 @@ insert into filters (id, project_id, filter_name, filter_type, filter_xml) value
   (31, 1, 'Requirements', 0, '<Filter><Field Name="Item Type"><Search ID="1" PID="0">REQ</Search></Field></Filter>');
 insert into sys_grid_columns (frm_name, grd_name, grd_column_name, col_caption, col_show, grid_order) values
   ('frmSMSearch', 'grdObjects', 'obj_name', 'Name', 'Y', 1), ('frmSMSearch', 'grdObjects', 'obj_status', 'Status', 'Y', 2);
+insert into sys_ol_messages (msg_id, msg_language, msg_caption, msg_const, msg_severe, msg_style, msg_text) values
+  (1, 1, 'QPack', 'MSG_DOC_SAVED', 64, 1, 'The document of #0 was saved. Open it now?');

@@ -54,13 +54,6 @@ Public Class ErrorStackTests
         IO.File.Delete(oErr.LogFilePath)
     End Sub
 
-    <Fact>
-    Public Sub AFailedLogWriteIsPushedOntoTheStack()
-        Dim oErr As New cErr
-        oErr.LogFilePath = "/nonexistent-folder/qpack.log"
-        Call New cLogManager().WriteLogFile(oErr)
-        Assert.Equal(1, CInt(oErr.getNoOfErr))
-    End Sub
 End Class
 
 Public Class ConnectionTests

@@ -10,9 +10,15 @@ Public Class cLogManager
     ''' methods. Each call assigns them again.
     ''' </summary>
     Private tsm As Object, applLog As Scripting.TextStream
+    ''' <summary>
+    ''' The cErr that WriteLogFile or PopLogFile was last given: the single-line and application-log
+    ''' methods write to its log file and report to it.
+    ''' </summary>
+    Private mErr As Object
 
     Public Function WriteLogFile(ByRef oErr) As Object
         On Error GoTo procEH
+        mErr = oErr
 
         If fso.FileExists(oErr.LogFilePath) Then
             ' ForAppending keeps the earlier content. CreateTextFile is only reached when the file
@@ -68,7 +74,7 @@ FinalExit:
 
         Dim errInfo As Object
 
-' A logging failure is not raised here. The composed text replaces Err.Description and is pushed
+' A logging failure is not raised here. The composed text becomes the cErr's Description and is pushed
 ' onto the caller's error stack, so the caller sees it there.
 procEH:
         'writing to log file failed
@@ -76,13 +82,13 @@ procEH:
                "Error Number: " & Err.Number & vbCrLf & _
                "Error Description: " & Err.Description & vbCrLf & _
                "Error Date & Time: " & Now()
-        Err.Description = errInfo
+        oErr.Description = errInfo
         oErr.Push()
 
     End Function
 
     Public Function WriteLogLine(ByRef strErr As String) As Object
-        Dim oErr As Object
+        Dim oErr As Object = mErr
         On Error GoTo procEH
 
         If fso.FileExists(oErr.LogFilePath) Then
@@ -120,7 +126,7 @@ procEH:
     End Function
 
     Public Function ClearLogFile() As Object
-        Dim oErr As Object
+        Dim oErr As Object = mErr
         On Error GoTo procEH
 
         If fso.FileExists(oErr.LogFilePath) Then
@@ -156,7 +162,7 @@ procEH:
     ''' application-log writes reopen the file for appending.
     ''' </summary>
     Public Function open_appl_log() As Object
-        Dim oErr As Object
+        Dim oErr As Object = mErr
         On Error GoTo procEH
 
         If fso.FileExists(oErr.LogFilePath) Then
@@ -201,7 +207,7 @@ procEH:
     End Function
 
     Public Sub close_appl_log_file()
-        Dim oErr As Object
+        Dim oErr As Object = mErr
         On Error GoTo procEH
 
         ' The file is opened for appending with no existence check. OpenTextFile raises an error
@@ -238,7 +244,7 @@ procEH:
     End Sub
 
     Public Function write_appl_log(ByRef txt As String) As Object
-        Dim oErr As Object
+        Dim oErr As Object = mErr
         On Error GoTo procEH
 
         ' Each call opens, writes one line and closes, so no stream stays open between calls.
@@ -275,6 +281,7 @@ procEH:
     ''' </summary>
     Public Function PopLogFile(ByRef oErr) As Object
         On Error GoTo procEH
+        mErr = oErr
 
         If fso.FileExists(oErr.LogFilePath) Then
             tsm = fso.OpenTextFile(oErr.LogFilePath, Scripting.IOMode.ForAppending)
@@ -327,7 +334,7 @@ procEH:
                "Error Number: " & Err.Number & vbCrLf & _
                "Error Description: " & Err.Description & vbCrLf & _
                "Error Date & Time: " & Now()
-        Err.Description = errInfo
+        oErr.Description = errInfo
         oErr.Push()
 
     End Function

@@ -56,7 +56,9 @@ Friend Class frmERR
 			End If
 			
 			For	Each C In ButtonCaptions
+				If System.Windows.Forms.TextRenderer.MeasureText(CStr(C), cmdButton.Item(0).Font).Width > ButtonWidth Then ButtonWidth = System.Windows.Forms.TextRenderer.MeasureText(CStr(C), cmdButton.Item(0).Font).Width
 			Next C
+			Width = System.Windows.Forms.TextRenderer.MeasureText(Prompt, lblCaption.Font).Width
 			
 			ButtonWidth = ButtonWidth + 10
 			If ButtonWidth < MinButtonWidth Then
@@ -70,38 +72,38 @@ Friend Class frmERR
 				
 			Loop 
 			
-			cmdButton.Item(0).Width = VB6.TwipsToPixelsX(ButtonWidth)
+			cmdButton.Item(0).Width = ButtonWidth
 			
 			With lblCaption
 				.AutoSize = False
 				If img = CMBStandardIconEnum.IDI_NONE Then
-					.Left = VB6.TwipsToPixelsX(10)
+					.Left = 10
 					If Width + 20 > MaxMsgBoxWidth Then
-						.Width = VB6.TwipsToPixelsX(480)
+						.Width = 480
 						Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * 500))
 					Else
 						If Width + 20 > (ButtonWidth + 20) * (UBound(ButtonCaptions) + 1) Then
 							Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * (Width + 20)))
-							.Width = VB6.TwipsToPixelsX(Width)
+							.Width = Width
 						Else
 							Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * ((ButtonWidth + 20) * (UBound(ButtonCaptions) + 1))))
-							.Width = VB6.TwipsToPixelsX(((ButtonWidth + 20) * (UBound(ButtonCaptions) + 1)) - 20)
+							.Width = ((ButtonWidth + 20) * (UBound(ButtonCaptions) + 1)) - 20
 						End If
 					End If
 				Else
-					.Left = VB6.TwipsToPixelsX(52)
+					.Left = 52
 					If Width + 62 > MaxMsgBoxWidth Then
-						.Width = VB6.TwipsToPixelsX(438)
+						.Width = 438
 						Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * 500))
 					Else
 						If Width + 62 > (ButtonWidth + 20) * (UBound(ButtonCaptions) + 1) Then
 							Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * (Width + 62)))
-							.Width = VB6.TwipsToPixelsX(Width)
-							.Top = VB6.TwipsToPixelsY(16)
+							.Width = Width
+							.Top = 16
 						Else
 							Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * ((ButtonWidth + 20) * (UBound(ButtonCaptions) + 1))))
 							.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * (Width + 62)))
-							.Top = VB6.TwipsToPixelsY(16)
+							.Top = 16
 						End If
 					End If
 				End If
@@ -109,16 +111,16 @@ Friend Class frmERR
 			
 			lblCaption.Text = Prompt
 			
-			If VB6.PixelsToTwipsY(lblCaption.Height) < 32 And Not img = CMBStandardIconEnum.IDI_NONE Then
-				cmdButton.Item(0).Top = VB6.TwipsToPixelsY(52)
+			If lblCaption.Height < 32 And Not img = CMBStandardIconEnum.IDI_NONE Then
+				cmdButton.Item(0).Top = 52
 				' Setting 0 first makes the next line add to the form's minimum height rather than
 				' to a height left over from earlier.
 				Me.Height = 0
-				Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Height) + ((VB6.TwipsPerPixelY * (VB6.PixelsToTwipsY(cmdButton.Item(0).Height) + 62))))
+				Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Height) + ((VB6.TwipsPerPixelY * (cmdButton.Item(0).Height + 62))))
 			Else
-				cmdButton.Item(0).Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(lblCaption.Top) + VB6.PixelsToTwipsY(lblCaption.Height) + 10)
+				cmdButton.Item(0).Top = lblCaption.Top + lblCaption.Height + 10
 				Me.Height = 0
-				Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Height) + ((VB6.TwipsPerPixelY * (VB6.PixelsToTwipsY(cmdButton.Item(0).Height) + VB6.PixelsToTwipsY(lblCaption.Height) + 30))))
+				Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Height) + ((VB6.TwipsPerPixelY * (cmdButton.Item(0).Height + lblCaption.Height + 30))))
 			End If
 			
 			If Not img = CMBStandardIconEnum.IDI_NONE Then hIcon = LoadStandardIcon(0, img)
@@ -173,7 +175,8 @@ Friend Class frmERR
 			If LANGUAGE = 1 Then
 				lblCaption.RightToLeft = System.Windows.Forms.RightToLeft.Yes
 				Me.RightToLeft = System.Windows.Forms.RightToLeft.Yes
-				lblCaption.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(Me.ClientRectangle.Width) - Temp) - 2)
+				' The right-to-left form keeps left-to-right coordinates here, so the value is where the label ends.
+				lblCaption.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(Me.ClientRectangle.Width) - Temp) - 2) - lblCaption.Width
 			End If
 			
 			' Reset so a close that does not go through a button returns 0 rather than an earlier
