@@ -318,22 +318,27 @@ Err_Handler:
         On Error GoTo Err_View_Form
 
 
+        Dim sButtons() As Object
         Select Case msg_style
             Case MsgBoxStyle.OkOnly
-
+                sButtons = {"Ok"}
             Case MsgBoxStyle.OkCancel
-
+                sButtons = {"Ok", "Cancel"}
             Case MsgBoxStyle.AbortRetryIgnore
-
+                sButtons = {"Abort", "Retry", "Ignore"}
             Case MsgBoxStyle.YesNo
-
+                sButtons = {"Yes", "No"}
             Case MsgBoxStyle.YesNoCancel
-
+                sButtons = {"Yes", "No", "Cancel"}
             Case MsgBoxStyle.RetryCancel
-
+                sButtons = {"Retry", "Cancel"}
             Case Else
-
+                sButtons = {"Ok"}
         End Select
+        ' The details tree holds the stacked errors, so its button is there only when there are some.
+        If Not isEmpty Then sButtons = sButtons.Concat({"Show Details>>"}).ToArray()
+        pop_OlMsg_const = frmERR.CustomMessageBox(message, msg_Severity, msg_caption, sButtons)
+        frmERR.Dispose()
 
         Exit Function
 
@@ -390,6 +395,7 @@ Err_View_Form:
         Dim i As Int16
         Dim str As String
         Dim LogMng As New cLogManager
+        frmERR.tvMain.Nodes.Clear()
         For i = 1 To getNoOfErr
             key1 = "key" + CStr(i)
             If (i = 1) Then
@@ -397,7 +403,12 @@ Err_View_Form:
             Else
                 curr_node = "key" & i
             End If
-
+            ' One node an entry, with its fields below it.
+            With frmERR.tvMain.Nodes.Add(curr_node, errLog(i).mClassName & "." & errLog(i).mMethodName & ": " & errLog(i).mDescription)
+                .Nodes.Add(curr_node & "num", "Number: " & errLog(i).mNumber)
+                .Nodes.Add(curr_node & "user", "Message: " & errLog(i).mUserDesc)
+                .Nodes.Add(curr_node & "time", "Time: " & errLog(i).mTime)
+            End With
         Next i
 
 Err_Handler:
@@ -477,22 +488,27 @@ Err_Handler:
         On Error GoTo Err_View_Form
 
 
+        Dim sButtons() As Object
         Select Case Me.msg_style
             Case MsgBoxStyle.OkOnly
-
+                sButtons = {"Ok"}
             Case MsgBoxStyle.OkCancel
-
+                sButtons = {"Ok", "Cancel"}
             Case MsgBoxStyle.AbortRetryIgnore
-
+                sButtons = {"Abort", "Retry", "Ignore"}
             Case MsgBoxStyle.YesNo
-
+                sButtons = {"Yes", "No"}
             Case MsgBoxStyle.YesNoCancel
-
+                sButtons = {"Yes", "No", "Cancel"}
             Case MsgBoxStyle.RetryCancel
-
+                sButtons = {"Retry", "Cancel"}
             Case Else
-
+                sButtons = {"Ok"}
         End Select
+        ' The details tree holds the stacked errors, so its button is there only when there are some.
+        If Not isEmpty Then sButtons = sButtons.Concat({"Show Details>>"}).ToArray()
+        pop_OlMsg_fromDB = frmERR.CustomMessageBox(Me.msg_text, Me.icon, Me.msg_caption, sButtons)
+        frmERR.Dispose()
 
         Exit Function
 
