@@ -7,26 +7,6 @@ Imports Xunit
 ''' </summary>
 Public Class MessageBoxTests
 
-    ''' <summary>Once the dialog is up, hands it to look and then clicks the button captioned click.</summary>
-    Private Shared Sub ClickWhenShown(ByVal click As String, ByVal look As Action(Of Form))
-        Dim timer As New Timer With {.Interval = 200}
-        AddHandler timer.Tick, Sub()
-                                   For Each form As Form In Application.OpenForms
-                                       If form.Visible Then
-                                           timer.Stop()
-                                           look(form)
-                                           Controls(Of Button)(form).First(Function(b) b.Text = click).PerformClick()
-                                           Return
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-    End Sub
-
-    Private Shared Function Controls(Of T As Control)(ByVal parent As Control) As IEnumerable(Of T)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) Controls(Of T)(c).Concat(If(TypeOf c Is T, {CType(c, T)}, {})))
-    End Function
-
     Private Shared Function NewErr() As cErr
         Dim oErr As New cErr
         oErr.LogFilePath = IO.Path.GetTempFileName()

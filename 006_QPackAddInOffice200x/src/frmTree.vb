@@ -287,7 +287,6 @@ Looping:    Next
             GetTree(m_userName, m_userPWD, m_verID, m_ObjID, m_iLevelDep, m_Entety)
 
         Catch ex As Exception
-            Me.Dispose()
             AddErrorHandlerWithTip(Me, stTortoise, "QPack Tree", ToolTipIcon.Error, 10000, ex)
 
         End Try

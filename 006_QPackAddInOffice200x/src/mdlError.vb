@@ -34,7 +34,7 @@ Module mdlError
     Public Function Start_Error_File(ByVal vPath As String, Optional ByVal bReset As Boolean = False) As Boolean
         Dim sVersion As String = "Version {0}.{1}.{2}.{3:00}"
         ' {3:00} pads the last number to two digits, so 7 is written as 07.
-        sVersion = String.Format(sVersion, My.Application.Info.Version.Major, My.Application.Info.Version.MajorRevision, My.Application.Info.Version.Minor, My.Application.Info.Version.MinorRevision)
+        sVersion = String.Format(sVersion, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build, My.Application.Info.Version.Revision)
         Try
             If bReset = False Then
                 ' Once a path is set, later calls without bReset return True and leave the file
