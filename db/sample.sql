@@ -23,3 +23,11 @@ insert into sys_grid_columns (frm_name, grd_name, grd_column_name, col_caption, 
   ('frmSMSearch', 'grdObjects', 'obj_name', 'Name', 'Y', 1), ('frmSMSearch', 'grdObjects', 'obj_status', 'Status', 'Y', 2);
 insert into sys_ol_messages (msg_id, msg_language, msg_caption, msg_const, msg_severe, msg_style, msg_text) values
   (1, 1, 'QPack', 'MSG_DOC_SAVED', 64, 1, 'The document of #0 was saved. Open it now?');
+-- What the test form of QpackDocGen asks for: filter 5 and object 3 in version 4 (2.0), entity 1.
+insert into project_version (version_id, project_id, ver_major, ver_minor) values (4, 1, 2, 0);
+insert into objects (id, project_id, obj_key, obj_type, obj_name, obj_description, obj_status, obj_category, obj_version) values
+  (3, 1, 'REQ-3', 'REQ', 'Cart', '<p>Holds the items to buy.</p>', 'NEW', 'FUNC', 4);
+insert into objects_ver_view (id, view_version, original_id, parent_original_id, action_type) values
+  (1, 4, 1, 1, 'FILL'), (3, 4, 3, 1, 'FILL');
+insert into obj_type_constraint values (1, 'PROJECT', 'REQ');
+insert into filters (id, project_id, filter_name, filter_type, filter_xml) values (5, 1, 'All items', 0, '<Filter></Filter>');
