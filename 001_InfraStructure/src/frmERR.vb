@@ -56,7 +56,7 @@ Friend Class frmERR
 			End If
 			
 			For	Each C In ButtonCaptions
-				If System.Windows.Forms.TextRenderer.MeasureText(CStr(C), cmdButton.Item(0).Font).Width > ButtonWidth Then ButtonWidth = System.Windows.Forms.TextRenderer.MeasureText(CStr(C), cmdButton.Item(0).Font).Width
+				ButtonWidth = Math.Max(ButtonWidth, System.Windows.Forms.TextRenderer.MeasureText(CStr(C), cmdButton.Item(0).Font).Width)
 			Next C
 			Width = System.Windows.Forms.TextRenderer.MeasureText(Prompt, lblCaption.Font).Width
 			

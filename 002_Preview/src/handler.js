@@ -44,11 +44,16 @@ function headerSafe(html) {
     return html.replace(/[\r\n]+/g, " ").replace(/[^\x20-\x7e]/g, function (c) { return "&#" + c.charCodeAt(0) + ";"; });
 }
 
+// Names and keys are text, not markup.
+function escapeHtml(text) {
+    return String(text).replace(/&/g, "&amp;").replace(/</g, "&lt;").replace(/>/g, "&gt;").replace(/"/g, "&quot;");
+}
+
 // Opens a section: its anchor, its numbered heading, an Edit link where it is editable, and the
 // box that holds its description until closeSection.
 function setSection(id, version, key, number, editable, name) {
     sections[id] = { version: version, name: name };
-    document.write('<a name="' + key + '"></a><h3>' + number + ' ' + name + '</h3>');
+    document.write('<a name="' + escapeHtml(key) + '"></a><h3>' + escapeHtml(number + ' ' + name) + '</h3>');
     if (editable == "TRUE")
         document.write('<a href="javascript:editSection(' + id + ')" id="edit_' + id + '">Edit</a>');
     document.write('<div id="sec_' + id + '">');
