@@ -24,7 +24,6 @@ Namespace ADODB
     Public Enum LockTypeEnum
         adLockUnspecified = -1
         adLockReadOnly = 1
-        adLockPessimistic = 2
         adLockOptimistic = 3
         adLockBatchOptimistic = 4
     End Enum
@@ -176,12 +175,6 @@ Namespace ADODB
             mPos = 0
         End Sub
 
-        Public ReadOnly Property State As ObjectStateEnum
-            Get
-                Return If(mView Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
-            End Get
-        End Property
-
         Public Sub Close()
             View()
             mView = Nothing
@@ -225,12 +218,6 @@ Namespace ADODB
         Public ReadOnly Property EOF As Boolean
             Get
                 Return mPos >= View().Count
-            End Get
-        End Property
-
-        Public ReadOnly Property BOF As Boolean
-            Get
-                Return mPos < 0 OrElse View().Count = 0
             End Get
         End Property
 
@@ -295,8 +282,6 @@ Namespace ADODB
     End Class
 
     Public Class Fields
-        Implements IEnumerable
-
         Private ReadOnly mRs As Recordset
 
         Friend Sub New(ByVal rs As Recordset)
@@ -322,10 +307,6 @@ Namespace ADODB
                 Return New Field(mRs, col)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return (From c As DataColumn In mRs.Table.Columns Select New Field(mRs, c)).GetEnumerator()
-        End Function
     End Class
 
     Public Class Field
