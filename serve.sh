@@ -4,8 +4,9 @@
 #   bash serve.sh stop                            stops every site that it started
 set -euo pipefail
 root=$(cd "$(dirname "$0")" && pwd)
+# Stops the processes whose pid files are given.
 stop() {
-  for pid in /tmp/qpack-site-*/*.pid; do
+  for pid in "$@"; do
     [ -f "$pid" ] && kill "$(cat "$pid")" 2>/dev/null || true
     rm -f "$pid"
   done
@@ -14,12 +15,12 @@ case "${1:-}" in
   preview) site=002_Preview/src; port=${2:-8002} ;;
   app) site=004_part/src; port=${2:-8004} ;;
   qpackserv) site=stubs/QPackServ; port=${2:-8006} ;;
-  stop) stop; exit 0 ;;
+  stop) stop /tmp/qpack-site-*/*.pid; exit 0 ;;
   *) echo "usage: bash serve.sh preview|app|qpackserv [port] | stop" >&2; exit 2 ;;
 esac
 run=/tmp/qpack-site-$1
 mkdir -p "$run"
-for pid in "$run"/*.pid; do [ -f "$pid" ] && kill "$(cat "$pid")" 2>/dev/null || true; done
+stop "$run"/*.pid
 bash "$root/db/start-db.sh" --sample
 [ -n "${QPACK_NO_BUILD:-}" ] || dotnet build "$root/QPack.slnx" -nologo -v q -clp:ErrorsOnly >&2
 # The code reads qpack.xml from the parent of the site folder.

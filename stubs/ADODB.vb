@@ -343,6 +343,7 @@ Namespace ADODB
         Private ReadOnly ExecProc As New Regex("^\s*exec\s+(\w+)\s*(.*?)\s*;?\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         Private ReadOnly Bracketed As New Regex("\[(\w+)\]")
         Private ReadOnly Placeholder As New Regex("\?")
+        Private ReadOnly FromWord As New Regex("\G\bfrom\b", RegexOptions.IgnoreCase)
 
         Public Function Rewrite(ByVal sql As String) As String
             sql = ConvertDate.Replace(sql, AddressOf DateLiteral)
@@ -401,7 +402,7 @@ Namespace ADODB
                     ElseIf depth = 0 AndAlso c = ","c Then
                         items.Add(sql.Substring(itemStart, i - itemStart))
                         itemStart = i + 1
-                    ElseIf depth = 0 AndAlso Regex.IsMatch(sql.Substring(i), "^\bfrom\b", RegexOptions.IgnoreCase) AndAlso (i = 0 OrElse Not Char.IsLetterOrDigit(sql(i - 1)) AndAlso sql(i - 1) <> "_"c) Then
+                    ElseIf depth = 0 AndAlso FromWord.IsMatch(sql, i) Then
                         Exit While
                     End If
                 End If

@@ -4,9 +4,8 @@ set -uo pipefail
 root=$(cd "$(dirname "$0")/.." && pwd)
 cd "$root"
 export MONO_IOMAP=all
-bash db/start-db.sh || exit 1
 dotnet build QPack.slnx -nologo -v q -clp:ErrorsOnly || exit 1
-# The web applications that the tests call over HTTP.
+# The web applications that the tests call over HTTP; serving them starts PostgreSQL with the schema.
 for site in preview app qpackserv; do QPACK_NO_BUILD=1 bash serve.sh "$site" >/dev/null || exit 1; done
 trap 'bash serve.sh stop' EXIT
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)

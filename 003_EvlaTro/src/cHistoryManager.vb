@@ -46,14 +46,14 @@ Friend Class cHistoryManager
             {"CS13", oOldVO.CS13, vo.CS13}, {"CS14", oOldVO.CS14, vo.CS14}, {"CS15", oOldVO.CS15, vo.CS15}}
 
         For i = 0 To fields.GetUpperBound(0)
-            If FieldText(fields(i, 1)) <> FieldText(fields(i, 2)) Then
+            If CStr(fields(i, 1)) <> CStr(fields(i, 2)) Then
                 historyVO = New cSYS_HISTORYVO
                 historyVO.Change_no = iChangeNo
                 historyVO.ChangeComment = vo.Obj_comment
                 historyVO.FieldName = fields(i, 0)
                 historyVO.Column_name = fields(i, 0)
-                historyVO.OriginalValue = FieldText(fields(i, 1))
-                historyVO.NewValue = FieldText(fields(i, 2))
+                historyVO.OriginalValue = CStr(fields(i, 1))
+                historyVO.NewValue = CStr(fields(i, 2))
                 historyVO.Obj_id = vo.ID
                 historyVO.Obj_version = vo.Obj_version
                 historyVO.Project_id = vo.Project_id
@@ -74,9 +74,4 @@ L0:
             oErr.Push()
         End If
     End Sub
-
-    Private Function FieldText(ByVal value As Object) As String
-        If value Is Nothing Then Return ""
-        Return CStr(value)
-    End Function
 End Class
