@@ -103,6 +103,18 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             SetIndex(btn, Index)
         End Sub
 
+        Public Function UBound() As Short
+            Return mButtons.Keys.Max()
+        End Function
+
+        ' Removes a member that Load created, as VB6's Unload did.
+        Public Sub Unload(ByVal Index As Short)
+            Dim btn As Button = mButtons(Index)
+            mButtons.Remove(Index)
+            btn.Parent.Controls.Remove(btn)
+            btn.Dispose()
+        End Sub
+
         Private Sub OnButtonClick(ByVal sender As Object, ByVal e As EventArgs)
             RaiseEvent Click(sender, e)
         End Sub

@@ -13,6 +13,7 @@ Public Class AppSiteTests
     <Fact>
     Public Sub PreviewWaitScreenThenTheWrittenDocument()
         Assert.Contains("In Progress", TestHttp.Send(Url & "Preview.aspx?UserID=7", "GET").Body)
+        Assert.Null(TestHttp.Send(Url & "Preview.aspx?UserID=6", "GET").Location)
         Dim moved As TestHttp.Answer = TestHttp.Send(Url & "Preview.aspx?UserID=7", "GET")
         Assert.Matches("^/Users/carol/QPackDoc\d+\.Html$", moved.Location)
         Assert.Contains("setSection(24, 1, ""REQ-24"", ""2."", ""TRUE"", ""Logout"")", TestHttp.Send(Url & moved.Location.Substring(1), "GET").Body)

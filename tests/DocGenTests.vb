@@ -15,7 +15,7 @@ Public Class DocGenTests
     End Function
 
     Public Shared ReadOnly DocXml As String =
-        "<DocGen><General><CssFileName></CssFileName><docTitle>Carol's plan</docTitle><TOCTitle>Contents</TOCTitle><docType>html</docType></General>" &
+        "<DocGen><General><CssFileName></CssFileName><docTitle>Carol's plan -- draft</docTitle><TOCTitle>Contents</TOCTitle><docType>html</docType></General>" &
         Section(1, "node", "Tree", "<level>3</level><sourceID>20</sourceID><ENTITY>0</ENTITY>") &
         Section(2, "filter", "Open items", "<filterID>31</filterID><itemTypesToPrint>REQ</itemTypesToPrint>") &
         "</DocGen>"
@@ -44,6 +44,9 @@ Public Class DocGenTests
         Assert.NotNull(rs)
         Assert.Equal(5, rs.RecordCount)
         Assert.Equal({"20", "21", "22", "23", "24"}, order.Split(","c).Select(Function(s) s.Split(":"c)(0)).ToArray())
+        ' A root whose parent is not in the version is kept.
+        TestDb.Exec("update objects_ver_view set parent_original_id = 99 where id = 20")
+        Assert.Equal(1, main.Get_Node_Data(1, 20, 0, 0, order).RecordCount)
     End Sub
 
     <Fact>
@@ -51,7 +54,7 @@ Public Class DocGenTests
         Dim userName As String = ""
         Dim html As String = New cDocGenMain().GenerateDoc(7, userName)
         Assert.Equal("carol", userName)
-        Assert.Contains(">Carol's plan</p>", html)
+        Assert.Contains(">Carol's plan -- draft</p>", html)
         Assert.Contains(">Contents</a>", html)
         Assert.Contains("href=""#REQ-22"">1.1.  Password    [REQ-22]</a>", html)
         Assert.Contains("<li><a href=""#2.1. Login"">2.1. Login</a>", html)
@@ -78,6 +81,15 @@ Public Class DocGenTests
         Assert.Contains("setSection(24, 1, ""REQ-24"", ""2."",", html)
     End Sub
 
+    <Fact>
+    Public Sub FilterSectionWithNoItemsOfItsTypesPrintsNone()
+        TestDb.Exec("update users set user_preview = replace(user_preview, '<itemTypesToPrint>REQ<', '<itemTypesToPrint>MR<') where id = 7")
+        Dim html As String = New cDocGenMain().GenerateDoc(7)
+        Assert.DoesNotContain("Error Caught", html)
+        Assert.DoesNotContain("2.1. Login", html)
+        Assert.Contains("setSection(21, 1, ""REQ-21"", ""1."",", html)
+    End Sub
+
     Private Const DetailFlags As String = "<Details>False</Details><Defects>False</Defects><Attachments>False</Attachments><History>False</History>" &
         "<Relations>False</Relations><Prop_Key>False</Prop_Key><Prop_Category>False</Prop_Category><Prop_Status>False</Prop_Status>" &
         "<Prop_StartDate>False</Prop_StartDate><Prop_EE>False</Prop_EE><Prop_TargetVersion>False</Prop_TargetVersion>" &
@@ -86,7 +98,13 @@ Public Class DocGenTests
     <Fact>
     Public Sub DocumentErrorsAreReportedInThePage()
         Dim gen As New cDocGenMain()
+        Dim log As String = IO.Path.Combine(IO.Directory.GetParent(AppDomain.CurrentDomain.BaseDirectory).Parent.FullName, "docgen.log")
+        Dim logged As Long = If(IO.File.Exists(log), New IO.FileInfo(log).Length, 0)
         Assert.Contains("<b>Error Message: </b>Not Found data in user (Id=99)", gen.GenerateDoc(99))
+        ' The log holds the error itself, not a failure of its own handler.
+        Dim added As String = IO.File.ReadAllText(log).Substring(CInt(logged))
+        Assert.Contains("Not Found data in user (Id=99)", added)
+        Assert.DoesNotContain("Object reference not set", added)
         Assert.Contains("<b>Error Message: </b>User not found!", gen.GenerateDoc(6))
         ' A tree with no items gives its own message rather than a null reference.
         TestDb.Exec("delete from objects_ver_view where id >= 20")

@@ -12,9 +12,9 @@ Public Class FilterTests
 
     Public Shared Sub LoadData()
         TestDb.BaseData("insert into objects (id, project_id, obj_key, obj_type, obj_name, obj_status, obj_category, obj_version) values " &
-                    "(1, 1, 'PROJECT-1', 'PROJECT', 'Shop', 'NEW', '', 1), (40, 1, 'REQ-40', 'REQ', 'Cart', 'NEW', 'FUNC', 1), (41, 1, 'REQ-41', 'REQ', 'Pay', 'DONE', 'FUNC', 1)",
+                    "(1, 1, 'PROJECT-1', 'PROJECT', 'Shop', 'NEW', '', 1), (40, 1, 'REQ-40', 'REQ', 'Cart', 'NEW', 'FUNC', 1), (41, 1, 'REQ-41', 'REQ', 'Pay', 'DONE', 'FUNC', 1), (42, 1, 'REQ-42', 'REQ', '<b>Gift</b> & card', 'NEW', 'FUNC', 1)",
                     "insert into objects_ver_view (id, view_version, original_id, parent_original_id, action_type) values " &
-                    "(1, 1, 1, 1, 'FILL'), (40, 1, 40, 1, 'FILL'), (41, 1, 41, 1, 'FILL')",
+                    "(1, 1, 1, 1, 'FILL'), (40, 1, 40, 1, 'FILL'), (41, 1, 41, 1, 'FILL'), (42, 1, 42, 1, 'FILL')",
                     "insert into defects (id, defect_key, defect_name, defect_status) values (50, 'DEFECT-50', 'Crash on pay', 'OPEN')",
                     "insert into defects_ver_view (id, obj_id, view_version, action_type) values (50, 41, 1, 'FILL')",
                     "insert into sys_grid_columns (frm_name, grd_name, grd_column_name, col_caption, col_show, grid_order) values " &
@@ -30,6 +30,8 @@ Public Class FilterTests
         Assert.Contains("<TR><TH style=""background-color: Silver"">Name</TH><TH style=""background-color: Silver"">Status</TH></TR>", html)
         Assert.Contains("<TR><TD>Cart</TD><TD>NEW</TD></TR>", html)
         Assert.Contains("<TR><TD>Pay</TD><TD>DONE</TD></TR>", html)
+        ' Stored text is shown as text, not as markup.
+        Assert.Contains("<TR><TD>&lt;b&gt;Gift&lt;/b&gt; &amp; card</TD><TD>NEW</TD></TR>", html)
     End Sub
 
     <Fact>

@@ -34,7 +34,11 @@ Public Class MessageBoxTests
 
     <Fact>
     Public Sub YesNoReturnsNo()
-        ClickWhenShown("No", Sub(form) Assert.Equal({"Yes", "No"}, Controls(Of Button)(form).Where(Function(b) b.Visible).OrderBy(Function(b) b.Left).Select(Function(b) b.Text)))
+        ClickWhenShown("No", Sub(form)
+                                 Assert.Equal({"Yes", "No"}, Controls(Of Button)(form).Where(Function(b) b.Visible).OrderBy(Function(b) b.Left).Select(Function(b) b.Text))
+                                 ' The prompt is narrower than the buttons: its label fits beside the icon.
+                                 Assert.InRange(Controls(Of Label)(form).First().Width, 1, form.Width - 52)
+                             End Sub)
         Assert.Equal(MsgBoxResult.No, NewErr().pop_OlMsg_const("Save the changes?", MsgBoxStyle.Question, MsgBoxStyle.YesNo))
     End Sub
 
@@ -76,6 +80,10 @@ Public Class LogLineTests
         LogMng.ClearLogFile()
         Assert.StartsWith("Log file Cleared at: ", IO.File.ReadAllText(oErr.LogFilePath))
         Assert.True(oErr.isEmpty)
+        ' A log file that is not there is left alone.
+        IO.File.Delete(oErr.LogFilePath)
+        LogMng.ClearLogFile()
+        Assert.False(IO.File.Exists(oErr.LogFilePath))
     End Sub
 
     <Fact>

@@ -16,6 +16,8 @@ Public Class PreviewSiteTests
         Assert.Equal(200, wait.Status)
         Assert.Equal("1", wait.Refresh)
         Assert.Contains("In Progress", wait.Body)
+        ' Another user's request meanwhile gets no redirect to carol's document.
+        Assert.Null(TestHttp.Send(Url & "Default.aspx?UserID=6", "GET").Location)
         Dim moved As TestHttp.Answer = TestHttp.Send(Url & "Default.aspx?UserID=7", "GET")
         Assert.Equal(302, moved.Status)
         Assert.Matches("^/Users/carol/QPackDoc\d+\.Html$", moved.Location)

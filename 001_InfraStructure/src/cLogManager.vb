@@ -136,11 +136,11 @@ procEH:
             tsm.Write("Log file Cleared at: " & Now())
             tsm.WriteLine()
             tsm.WriteLine()
-        End If
 
-        ' Write adds no line end, so the next append continues on the same line.
-        tsm.Write("Log file closed at: " & Now())
-        tsm.Close() 'close the log
+            ' Write adds no line end, so the next append continues on the same line.
+            tsm.Write("Log file closed at: " & Now())
+            tsm.Close() 'close the log
+        End If
 
 FinalExit:
         Exit Function

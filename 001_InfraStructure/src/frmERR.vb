@@ -64,9 +64,9 @@ Friend Class frmERR
 			If ButtonWidth < MinButtonWidth Then
 				ButtonWidth = MinButtonWidth
 			End If
-			' Halves the width until (ButtonWidth + 20) * UBound fits in 500; with six 75-wide
-			' buttons, 95 * 5 = 475 already fits.
-			Do While ((ButtonWidth + 20) * UBound(ButtonCaptions)) > MaxMsgBoxWidth
+			' Halves the width until the row, (ButtonWidth + 20) per button, fits in 500; six
+			' 75-wide buttons take 95 * 6 = 570, so they are halved once.
+			Do While ((ButtonWidth + 20) * (UBound(ButtonCaptions) + 1)) > MaxMsgBoxWidth
 				
 				ButtonWidth = ButtonWidth / 2
 				
@@ -102,7 +102,7 @@ Friend Class frmERR
 							.Top = 16
 						Else
 							Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * ((ButtonWidth + 20) * (UBound(ButtonCaptions) + 1))))
-							.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * (Width + 62)))
+							.Width = ((ButtonWidth + 20) * (UBound(ButtonCaptions) + 1)) - 62
 							.Top = 16
 						End If
 					End If
@@ -133,6 +133,10 @@ Friend Class frmERR
 			' disable the close button
 			Call RemoveMenu(lSysMenu, SC_CLOSE, MF_BYCOMMAND)
 			
+			' Buttons loaded by an earlier call on this form are unloaded, so each index is loaded again.
+			For Idx = cmdButton.UBound To 1 Step -1
+				cmdButton.Unload(Idx)
+			Next Idx
 			Idx = 0
 			For	Each C In ButtonCaptions
 				If Idx = 0 Then

@@ -57,7 +57,7 @@ Partial Public Class _Default
         Dim DocRepoRef As String
         Dim rID As Integer = 0
         Dim isOK As Boolean = False
-        DocName = CStr(Now.Hour) + CStr(Now.Minute) + CStr(Now.Second)
+        DocName = Now.ToString("yyyyMMddHHmmssfff")
         Dim rRedirectTo As String
         Dim ck As HttpCookie
 
@@ -67,9 +67,10 @@ Partial Public Class _Default
             ck.Value = Request("UserID")
             ck.Expires = DateTime.Now.AddYears(1)
             Response.Cookies.Add(ck)
-            If Not String.IsNullOrEmpty(Application("file")) Then
-                rRedirectTo = Application("file")
-                Application.Item("file") = String.Empty
+            ' Each user has a slot of their own, so a document goes only to the user it was made for.
+            If Not String.IsNullOrEmpty(Application("file" & Request("UserID"))) Then
+                rRedirectTo = Application("file" & Request("UserID"))
+                Application.Item("file" & Request("UserID")) = String.Empty
                 Response.Redirect(rRedirectTo, True)
             End If
 
@@ -82,7 +83,7 @@ Partial Public Class _Default
             If isOK = False And rID = 0 Then Throw New Exception("User id is not valid")
 
             Response.AddHeader("Refresh", 1)
-            Application.Item("file") = String.Empty
+            Application.Item("file" & Request("UserID")) = String.Empty
             Call WriteWaitScr()
             Dim id1 As String = ""
             DocContents = DocObj.GenerateDoc(rID, id1).ToString
@@ -91,7 +92,7 @@ Partial Public Class _Default
                 Directory.CreateDirectory(Request.PhysicalApplicationPath + "\Users\" & id1)
             End If
             File.WriteAllText(Request.PhysicalApplicationPath + "\Users\" & id1 + "\QPackDoc" + DocName + ".Html", DocContents.ToString, System.Text.Encoding.UTF8)
-            Application.Item("file") = "Users\" & id1 & "\QPackDoc" + DocName + ".Html"
+            Application.Item("file" & Request("UserID")) = "Users\" & id1 & "\QPackDoc" + DocName + ".Html"
 
         Catch ex As Exception
             Throw ex

@@ -366,6 +366,7 @@ Catch_Err:
 
 Catch_Err:
         If (oErr.getNoOfErr > 0 Or Err.Number <> 0) Then
+            Unlock = False
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             oErr.ClassName = "Functions"

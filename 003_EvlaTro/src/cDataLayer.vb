@@ -692,7 +692,7 @@ L0:
         cmd = New ADODB.Command
         cmd.ActiveConnection = oParams.oConn
         Dim SQL_QRY As String = " insert into TEST_INSTANCE (ID, Test_id,Param_id,Instance_No,Param_Value)" & _
-"     select max(ID)+1, " & newTestID & "," & filedToCheck & ",Instance_No,Param_Value" & _
+"     select (select max(ID) from TEST_INSTANCE) + row_number() over (order by ID), " & newTestID & "," & filedToCheck & ",Instance_No,Param_Value" & _
 "    from TEST_INSTANCE" & _
 "    where Test_ID=" & sourceTestID & _
 "   and Status<>'DEL'" & _

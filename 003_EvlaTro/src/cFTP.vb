@@ -15,7 +15,7 @@ Friend Class cFTP
 	Private Declare Function FtpPutFile Lib "wininet.dll" Alias "FtpPutFileA" (ByVal hConnect As Integer, ByVal lpszLocalFile As String, ByVal lpszNewRemoteFile As String, ByVal dwFlags As Integer, ByVal dwContext As Integer) As Boolean
 	Private Declare Function FtpDeleteFile Lib "wininet.dll" Alias "FtpDeleteFileA" (ByVal hFtpSession As Integer, ByVal lpszFileName As String) As Boolean
 	Private Declare Function FtpCreateDirectory Lib "wininet.dll" Alias "FtpCreateDirectoryA" (ByVal hConnect As Integer, ByVal lpszDirectory As String) As Integer
-	Private Declare Function FtpGetFile Lib "wininet.dll" Alias "FtpGetFileA" (ByVal hConnect As Long, ByVal lpszRemoteFile As String, ByVal lpszNewFile As String, ByVal fFailIfExists As Long, ByVal dwFlagsAndAttributes As Long, ByVal dwFlags As Long, ByRef dwContext As Long) As Boolean
+	Private Declare Function FtpGetFile Lib "wininet.dll" Alias "FtpGetFileA" (ByVal hConnect As Integer, ByVal lpszRemoteFile As String, ByVal lpszNewFile As String, ByVal fFailIfExists As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal dwFlags As Integer, ByVal dwContext As Integer) As Boolean
 
 	''' <summary>
 	''' Copies one attachment by downloading it to the local Temp folder and uploading it under the
@@ -201,6 +201,7 @@ L1:
 		oErr.Push()
 		GoTo L5
 L2:
+		Call InternetCloseHandle(hInet)
 		Err.Description() = "The system was not able to connect to your ftp site. Please check your connection settings. "
 		oErr.Description() = "The system was not able to connect to your ftp site. Please check your connection settings. "
 		oErr.ClassName = CLASS_NAME
@@ -222,6 +223,8 @@ L3:
 		oErr.Push()
 		GoTo L5
 L4:
+		Call InternetCloseHandle(hFtpSession)
+		Call InternetCloseHandle(hInet)
 		oErr.ClassName = CLASS_NAME
 		oErr.MethodName = "Open_File"
 		oErr.UserDesc = "Fail to get file form FTP server. Connection was OK, Check if file exist: " & vbCrLf & _

@@ -207,8 +207,8 @@ Public Function Get_Column_Data_By_RS(ByVal comparisonText As String, ByVal data
     End If
     RS.MoveFirst()
     Do Until RS.EOF
-        If Trim(RS.Fields(comparisonColumn).Value) = comparisonText Then
-            Get_Column_Data_By_RS = HandleNullVar(Trim(RS.Fields(dataColumn).Value))
+        If HandleNullVar(RS.Fields(comparisonColumn).Value) = comparisonText Then
+            Get_Column_Data_By_RS = HandleNullVar(RS.Fields(dataColumn).Value)
             RS.MoveFirst()
             Exit Function
         End If
@@ -547,10 +547,8 @@ Public Function Get_Dependant_Version_String(ByRef oParams As cParams, Optional 
     End If
     For i = LBound(iArrVersions) To UBound(iArrVersions)
         If iArrVersions(i) <> "" Then
-            If sRet <> "" Then sRet = sRet & ","
-            If endVersion = 0 Then
-                sRet = sRet & iArrVersions(i)
-            ElseIf CDbl(iArrVersions(i)) < endVersion Then
+            If endVersion = 0 OrElse CDbl(iArrVersions(i)) < endVersion Then
+                If sRet <> "" Then sRet = sRet & ","
                 sRet = sRet & iArrVersions(i)
             End If
         End If
@@ -584,6 +582,7 @@ Public Function Get_PF_ParentID(ByRef oParams As cParams, ByVal ObjID As Long, B
     If oObjVO.obj_type = Nothing Then GoTo CleanUp
 
     nOrignalID = oObjVO.Original_id
+    sCurrentObjType = oObjVO.obj_type
 
     If sCurrentObjType = "PROJECT" Or sCurrentObjType = "MRD_PROJECT" Then
         nObjID = oParams.gProjectID
@@ -721,6 +720,7 @@ Public Function Get_Notif_ParentID(ByRef oParams As cParams, ByVal ObjID As Long
     If oObjVO.obj_type = Nothing Then GoTo CleanUp
 
     nOrignalID = oObjVO.Original_id
+    sCurrentObjType = oObjVO.obj_type
 
     If sCurrentObjType = "PROJECT" Or sCurrentObjType = "MRD_PROJECT" Then
         nObjID = oParams.gProjectID

@@ -348,7 +348,8 @@ Err_:
             End If
             If sObjType = "T_EXEC" Then
                 If projectSourceID <> oParams.gProjectID And projectSourceID > 0 And oParams.gMainMode = "SOLUTION" Then
-                    sErrMessage = Replace("MSG_CANOT_COPY_EXEC", "<ExecName>", objVO.obj_name)
+                    sErrMessage = Replace(MSG_CANOT_COPY_EXEC, "<ExecName>", objVO.obj_name)
+                    Err.Raise(vbObjectError + 1, CLASS_NAME, sErrMessage)
                 Else
                     ' The copied execution gets a new execution record, reset to NO_RUN and marked
                     ' as changed by the logged-in user now.
@@ -397,11 +398,11 @@ Err_:
         ' The same sstep is reused for every row, and every field read here is overwritten on each
         ' pass.
         Do While Not rec.EOF
-            sstep.Command_params = oFuncs.HandleNullVar(Replace(rec.Fields("Command_params").Value, "'", "''"))
-            sstep.Description = oFuncs.HandleNullVar(Replace(rec.Fields("Description").Value, "'", "''"))
-            sstep.Expected_res = oFuncs.HandleNullVar(Replace(rec.Fields("Expected_res").Value, "'", "''"))
-            sstep.SQL_Query = oFuncs.HandleNullVar(Replace(rec.Fields("SQL_Query").Value, "'", "''"))
-            sstep.step_command = oFuncs.HandleNullVar(Replace(rec.Fields("step_command").Value, "'", "''"))
+            sstep.Command_params = Replace(oFuncs.HandleNullVar(rec.Fields("Command_params").Value), "'", "''")
+            sstep.Description = Replace(oFuncs.HandleNullVar(rec.Fields("Description").Value), "'", "''")
+            sstep.Expected_res = Replace(oFuncs.HandleNullVar(rec.Fields("Expected_res").Value), "'", "''")
+            sstep.SQL_Query = Replace(oFuncs.HandleNullVar(rec.Fields("SQL_Query").Value), "'", "''")
+            sstep.step_command = Replace(oFuncs.HandleNullVar(rec.Fields("step_command").Value), "'", "''")
             sstep.Step_no = oFuncs.HandleNullNum(rec.Fields("Step_no").Value)
             newStepID = oDataLayer.Ins_Steps(oParams, sstep, "")
             If oErr.getNoOfErr > 0 Then Exit Do
@@ -442,6 +443,8 @@ Err_:
         recPrjRef = New ADODB.Recordset
         Dim oTestParamVO As New cTestParamsVO
 
+        ' A source project of 0 means the current project.
+        If lSourceProjectID = 0 Then lSourceProjectID = oParams.gProjectID
         ' Across projects, each source parameter is matched by name and reference table against
         ' the current project's list. A missing one is created, and the list is re-read to get its
         ' ID.

@@ -17,7 +17,7 @@ Module mMessage
     ''' letter. It is not a control character.
     ''' </summary>
     Public Const MSG_SIMILAR_SOLUTION_NAME As String = "A solution\project with the same name you specified already exists. Please specify a differant solution name."
-    Public Const MSG_SIMILAR_MRD_NAME As String = "A MRD with the same name you specified already exists. Please specify a differant solution name."
+    Public Const MSG_SIMILAR_MRD_NAME As String = "A MRD with the same name you specified already exists. Please specify a differant MRD name."
     Public Const MSG_NO_USERS_GROUPS As String = "You must first add a group."
     Public Const MSG_CHANGE_USER_GROUP As String = "Please select a user."
     Public Const MSG_REMOVE_MRD_USER As String = "Are you sure you want to remove the selected user from the MRD Manager?"

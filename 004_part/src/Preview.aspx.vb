@@ -47,7 +47,7 @@ Public Class _Preview
         blnIn = False
 
         Dim strFolderName As String
-        strFolderName = (CStr(Now.Hour) & CStr(Now.Minute) & CStr(Now.Second))
+        strFolderName = Now.ToString("yyyyMMddHHmmssfff")
 
         Try
 
@@ -58,10 +58,11 @@ Public Class _Preview
             cok.Expires = DateTime.Now.AddYears(1)
             Response.Cookies.Add(cok)
 
-            If Not String.IsNullOrEmpty(CStr(Application.Item("file"))) Then
+            ' Each user has a slot of their own, so a document goes only to the user it was made for.
+            If Not String.IsNullOrEmpty(CStr(Application.Item("file" & Request("UserID")))) Then
                 Dim tmp_URL As String
-                tmp_URL = CStr(Application.Item("file"))
-                Application.Item("file") = String.Empty
+                tmp_URL = CStr(Application.Item("file" & Request("UserID")))
+                Application.Item("file" & Request("UserID")) = String.Empty
                 Response.Redirect(tmp_URL, True)
             End If
 
@@ -77,7 +78,7 @@ Public Class _Preview
             End If
 
             Response.AddHeader("Refresh", 1)
-            Application.Item("file") = String.Empty
+            Application.Item("file" & Request("UserID")) = String.Empty
             WriteWaitScr()
             Dim strUserFolderName As String
             strUserFolderName = ""
@@ -93,7 +94,7 @@ Public Class _Preview
 
             [System].IO.File.WriteAllText(Request.PhysicalApplicationPath & "\Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html", HTML.ToString(), [System].Text.Encoding.UTF8)
 
-            Application.Item("file") = "Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html"
+            Application.Item("file" & Request("UserID")) = "Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html"
 
         Catch ex As Exception
             Throw ex

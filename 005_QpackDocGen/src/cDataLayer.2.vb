@@ -38,7 +38,7 @@ Partial Friend Class cDataLayer
 
         oRS.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -89,7 +89,7 @@ Handler:
         oRS.ActiveConnection = Nothing
 
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -139,7 +139,7 @@ Handler:
 
         oRS.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -181,7 +181,7 @@ Handler:
 
         oRS.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -222,7 +222,7 @@ Handler:
 
         oRS.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -258,7 +258,7 @@ Handler:
 
         oRS.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -289,7 +289,7 @@ Handler:
         oRS.Open(sSql, oConn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
         oRS.MoveFirst()
 
-        ReDim arObjType(oRS.RecordCount)
+        ReDim arObjType(oRS.RecordCount - 1)
         While Not oRS.EOF
             ObjType = oRS.Fields("obj_type").Value
             DefaultDesc = oRS.Fields("Default_Desc").Value
@@ -300,7 +300,7 @@ Handler:
         oRS.ActiveConnection = Nothing
         GetObjType = arObjType
     Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -331,7 +331,7 @@ Handler:
         FilterGetFromTable = oRS
         oRS.ActiveConnection = Nothing
     Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -417,7 +417,7 @@ Handler:
 
         oRS.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -476,7 +476,7 @@ Handler:
                 " screen_controls s,process_flow p ,group_process_flow g," & _
                 "sys_ref_values r" & _
                 " where s.obj_type=O.Obj_type and s.show_processflow=1 and s.id=p.ctrl_id and from_val=O.Obj_status and g.Process_flow_id=p.id and" & _
-                " group_id=" & gUserID & _
+                " group_id=" & lGroupID & _
                 " and s.ref_table=r.table_code" & _
                 " and r.code=O.Obj_status" & _
                 " and r.Is_freeze=1" & _
@@ -485,7 +485,7 @@ Handler:
                 " screen_controls s,process_flow p ,group_process_flow g," & _
                 "sys_ref_values r" & _
                 " where s.obj_type=O.Obj_type and s.show_processflow=1 and s.id=p.ctrl_id and from_val=O.Obj_status and g.Process_flow_id=p.id and" & _
-                " group_id=" & gUserID & _
+                " group_id=" & lGroupID & _
                 " and s.ref_table=r.table_code" & _
                 " and r.code=O.Obj_status" & _
                 " and r.Is_freeze=1" & _
@@ -535,7 +535,7 @@ Handler:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString() & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 'message is customer, not system defined
@@ -572,7 +572,7 @@ Handler:
 
         oRS.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then

@@ -35,9 +35,9 @@ Partial Friend Class cDataLayer
 
 
 ' Normal completion also falls through into this handler, so it always runs. It pushes an entry
-' whenever oErr already holds errors, even if this call succeeded.
+' only when this call raised an error.
 ErrHand:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             ' Error number 1 is treated as a custom message and gets no stack trace.
@@ -85,7 +85,7 @@ ErrHand:
         End If
         GetEntity = cObjTypes ' "IN extract from obj_constraint table based on current Entity
 ErrHand:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -130,7 +130,7 @@ ErrHand:
         RsTemp.ActiveConnection = Nothing
 
 ErrHand:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then

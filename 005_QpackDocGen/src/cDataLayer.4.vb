@@ -312,7 +312,7 @@ Partial Friend Class cDataLayer
                                 Select Case sField
                                     Case "Custom Fields"
                                         sFieldName = oXMLElement.selectSingleNode(sOf & "Search[@ID='" & j & "']/@FieldName").text
-                                        sWhr = sWhr & oFuncs.Get_Filter_Value(oErr, oConn, rPrjSet, CInt(sPID), "OBJECTS", sFieldName, sOperator, sValue, sType_V, verView, "O", "", "", 0) & ")"
+                                        sWhr = sWhr & oFuncs.Get_Filter_Value(oErr, oConn, rPrjSet, IIf(sPID = "All" Or InStr(sPID, ",") > 0, 0, Val(sPID)), "OBJECTS", sFieldName, sOperator, sValue, sType_V, verView, "O", "", "", 0) & ")"
                                     Case "Constraint", "Source", "Persona", "Rational"
 
                                         Select Case sField
@@ -374,15 +374,15 @@ Partial Friend Class cDataLayer
 
             End If
             If bolMRD(1) = True Then
-                sRel = sRel & Replace(sFolderCondn, "1", "2")
+                sRel = sRel & Replace(sFolderCondn, "1.", "2.")
                 sMrdFrom = sMrdFrom & Replace(sChangeCondn, "1", "2")
             End If
             If bolMRD(2) = True Then
-                sRel = sRel & Replace(sFolderCondn, "1", "3")
+                sRel = sRel & Replace(sFolderCondn, "1.", "3.")
                 sMrdFrom = sMrdFrom & Replace(sChangeCondn, "1", "3")
             End If
             If bolMRD(3) = True Then
-                sRel = sRel & Replace(sFolderCondn, "1", "4")
+                sRel = sRel & Replace(sFolderCondn, "1.", "4.")
                 sMrdFrom = sMrdFrom & Replace(sChangeCondn, "1", "4")
             End If
             sSQLStr = sSQLStr & sMrdFrom
@@ -497,7 +497,7 @@ ErrHandler:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 mGlobal.Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & "Fail in Command: " & Err.GetException().TargetSite.Name
             Else
                 mGlobal.Trace = "Message custome by System"

@@ -225,6 +225,7 @@ Partial Friend Class cDataLayer
 
                 End If
             Next
+            gRSTestParameters.Filter = 0
             ReDim arrSpliped(0)
         End If
         sSQL = " Select " & sRunParamPrefix & sSQL & sTestCaseSQL & sFilterGroupID & sFilterExec

@@ -139,7 +139,7 @@ errHandler:
         Get_RS_By_Query = rs
         rs.ActiveConnection = Nothing
 errHandler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             'Display the errors if happen
             oErr.Description = Err.Description
             oErr.Number = Err.Number
@@ -164,16 +164,17 @@ errHandler:
         Dim rs As ADODB.Recordset
         rs = New ADODB.RecordsetClass
         rs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
-        If bAsSource Then sAndSourceClause = " WHERE Obj_Source in ('" & sObjKey & "')"
+        If bAsSource Then sAndSourceClause = " WHERE Obj_Source in (?)"
         If bAsTarget Then
             If sAndSourceClause = "" Then
-                sAndSourceClause = " WHERE Obj_Target in ('" & sObjKey & "')"
+                sAndSourceClause = " WHERE Obj_Target in (?)"
             Else
-                sAndSourceClause &= " Or Obj_Target in ('" & sObjKey & "')"
+                sAndSourceClause &= " Or Obj_Target in (?)"
             End If
         End If
         sAndSourceClause = "Select * from OBJECT_RELATIONS " & sAndSourceClause
-        rs.Open(sAndSourceClause, oConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic)
+        ' The key is passed as the value of each "?".
+        rs.Open(sAndSourceClause, oConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, Parameters:=New Object() {sObjKey, sObjKey})
         Get_Object_Relations_By_ObjectKey = rs
         rs.ActiveConnection = Nothing
 errHandler:
@@ -202,7 +203,7 @@ errHandler:
         rs.ActiveConnection = Nothing
         Get_RISK_SETTINGS = rs
 errHandler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             'Display the errors if happen
             oErr.Description = Err.Description
             oErr.Number = Err.Number
@@ -300,7 +301,7 @@ errHandler:
         rs.ActiveConnection = Nothing
         Get_OBJECT_RELATIONS_By_Multi_Keys = rs
 errHandler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             'Display the errors if happen
             oErr.Description = Err.Description
             oErr.Number = Err.Number
@@ -336,7 +337,7 @@ errHandler:
         rs.ActiveConnection = Nothing
         Get_OBJECTS_VER_VIEW_ByOriginalID = rs
 errHandler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             'Display the errors if happen
             oErr.Description = Err.Description
             oErr.Number = Err.Number
@@ -376,7 +377,7 @@ errHandler:
         rs.ActiveConnection = Nothing
         Get_OBJECTS_VER_VIEW_ByOriginalID_2 = rs
 errHandler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             'Display the errors if happen
             oErr.Description = Err.Description
             oErr.Number = Err.Number
@@ -421,7 +422,7 @@ errHandler:
         rs.ActiveConnection = Nothing
         Get_OBJECTS_VER_VIEW_ByOriginalID_For_Branch = rs
 errHandler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             'Display the errors if happen
             oErr.Description = Err.Description
             oErr.Number = Err.Number

@@ -113,6 +113,7 @@ Partial Friend Class cDataLayer
                     ' Labels each union branch with the item's name in the FilterBy column.
                     sListItemDescs(lSource) = "(select obj_name from objects where id=" & oFuncs.Get_Object_ID(oErr, sItemVal) & ")"
                 Next
+                If lSolutionID > 0 Then rsProj.Filter = 0
             End If
         End If
 
@@ -421,8 +422,9 @@ ErrLabel:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            ' Error number 1 gets a fixed text instead of a stack trace.
-            If Err.Number <> 1 Then
+            ' Error number 1, and an error held only in oErr (number 0), get a fixed text instead of
+            ' a stack trace.
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". Fail in Command: " & Err.GetException().TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -475,7 +477,7 @@ ErrLabel:
         Get_Users = rsData
         rsData.ActiveConnection = Nothing
 ErrLabel:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then

@@ -56,7 +56,7 @@ Partial Friend Class cDataLayer
                     " and V.action_type<>'DEL' and T.Obj_type=O.Obj_type "
 
             If Not bGetLinks Then
-                sSql &= " and V.action_type<>'LINK' and V1.action_type<>'LINK'"
+                sSql &= " and V.action_type<>'LINK' and isnull(V1.action_type,'')<>'LINK'"
 
             End If
             If Not bGetHead Then
@@ -73,7 +73,7 @@ Partial Friend Class cDataLayer
         oRs.ActiveConnection = Nothing
 
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -100,7 +100,7 @@ Handler:
         Get_SYS_GRID_COLUMNS = oRs
         oRs.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then
@@ -140,7 +140,7 @@ Handler:
         Get_ITEM_DATA = oRs
         oRs.ActiveConnection = Nothing
 Handler:
-        If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
+        If Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             If Err.Number <> 1 Then

@@ -36,10 +36,10 @@ Public Class cDocGenMain
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             GoTo errHandler
         End If
-        ' Wrapping the title text in an XML comment keeps LoadXml from parsing it as markup, so
-        ' the title content stays out of the document tree.
-        sResult = Replace(sResult, "<docTitle>", "<docTitle><!-- ")
-        sResult = Replace(sResult, "</docTitle>", " --></docTitle>")
+        ' Wrapping the title text in a CDATA section keeps LoadXml from parsing it as markup, so
+        ' the title is kept as it was written.
+        sResult = Replace(sResult, "<docTitle>", "<docTitle><![CDATA[")
+        sResult = Replace(sResult, "</docTitle>", "]]></docTitle>")
         sMethodStep = "LoadXML"
         Call objXML.LoadXml(sResult)
         If Err.Number <> 0 Then GoTo errHandler
@@ -73,8 +73,9 @@ errHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            ' Error number 1 gets fixed text instead of a stack trace.
-            If Err.Number <> 1 Then
+            ' Error number 1, and an error held only in oErr (number 0), get fixed text instead of a
+            ' stack trace.
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString() & _
                     ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else

@@ -41,8 +41,8 @@ Friend Class cDocGenServices
             Case "SectionParams"
                 _Error = "/DocGen/section[@id='" & 1 & "']/docTitle"
         End Select
-        hstr1 = VB.Replace(objXML.selectSingleNode(_Error).InnerXml, "<!-- ", "")
-        hstr1 = VB.Replace(hstr1, " -->", "")
+        hstr1 = VB.Replace(objXML.selectSingleNode(_Error).InnerXml, "<![CDATA[", "")
+        hstr1 = VB.Replace(hstr1, "]]>", "")
 
         hstr2 = oXML.getXMLParams(oErr, "GeneralParams", "TOCTitle", "", 0)
         If oErr.getNoOfErr > 0 Then GoTo Err_Renamed
@@ -122,7 +122,7 @@ Err_Renamed:
             oErr.Description = Err.Description
             oErr.Number = Err.Number
 
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -226,7 +226,7 @@ Err_Renamed:
                 oErr.Description = Err.Description
                 oErr.Number = Err.Number
 
-                If Err.Number <> 1 Then
+                If Err.Number <> 1 And Err.Number <> 0 Then
                     Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
                 Else
                     Trace = "Message custome by System"
@@ -477,7 +477,7 @@ Err_Renamed:
                 oErr.Description = Err.Description
                 oErr.Number = Err.Number
 
-                If Err.Number <> 1 Then
+                If Err.Number <> 1 And Err.Number <> 0 Then
                     Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
                 Else
                     Trace = "Message custome by System"
@@ -530,7 +530,7 @@ Err_Renamed:
             oErr.Description = Err.Description & "(Preview: " & Preview & ")"
             oErr.Number = Err.Number
 
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -621,7 +621,7 @@ err_arrangeOrder:
             oErr.Description = Err.Description
             oErr.Number = Err.Number
 
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -751,7 +751,7 @@ err_arrangeOrder:
         rsFilter.Filter = (tmpdd)
 
         index = 1
-        rsFilter.MoveFirst()
+        If rsFilter.RecordCount > 0 Then rsFilter.MoveFirst()
 
         Do While Not rsFilter.EOF
             If docType = "html" Then
@@ -779,7 +779,7 @@ err_print_filter:
             oErr.Description = Err.Description
             oErr.Number = Err.Number
 
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -824,7 +824,7 @@ err_build_obj_type_filter:
             oErr.Description = Err.Description
             oErr.Number = Err.Number
 
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -879,7 +879,7 @@ Err_Renamed:
             oErr.Description = Err.Description
             oErr.Number = Err.Number
 
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"

@@ -87,7 +87,7 @@ ErrHandler:
             oParams.oErr.Description = oParams.oErr.Description & "\" & Err.Description
             oParams.oErr.Number = Err.Number
 
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                     ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -130,7 +130,7 @@ ErrHandler:
                     oParams.gProject_ver_release = sPart
                     sPart = ""
                 End If
-            ElseIf (Asc(sChar) > 48) Or (Asc(sChar) < 57) Then
+            ElseIf (Asc(sChar) >= 48) And (Asc(sChar) <= 57) Then
                 sPart = sPart & sChar
             Else
                 oParams.gProject_ver_build = ""
@@ -156,7 +156,7 @@ ErrHandler:
             oParams.oErr.Description = oParams.oErr.Description & "\" & Err.Description
             oParams.oErr.Number = Err.Number
 
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                                 ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -330,7 +330,7 @@ ErrHandler:
                 If lIndex > 0 Then
                     sDOLValue = VB.Left(sValue, lIndex - 1)
                     pos = InStr(lIndex + 1, sValue, ".", CompareMethod.Text)
-                    sDOLType = (Mid(sValue, lIndex + 1, Len(sValue) - pos - lIndex))
+                    sDOLType = (Mid(sValue, lIndex + 1, IIf(pos > 0, pos, Len(sValue) + 1) - lIndex - 1))
                     rsVer = oDL.Get_Project_Versions(oErr, oConn, CStr(lProjectID))
                     If oErr.getNoOfErr > 0 Then
                         GoTo ErrHandler
@@ -463,8 +463,8 @@ ErrHandler:
 
                     ElseIf sOperator = "<>" Then
 
-                        sFilter = sColmnPrefix & sField & " < " & Format_Date(oErr, sValue, "00:00:00")
-                        sFilter = sFilter & " AND " & sColmnPrefix & sField & " > " & Format_Date(oErr, sValue, "23:59:00")
+                        sFilter = "(" & sColmnPrefix & sField & " < " & Format_Date(oErr, sValue, "00:00:00")
+                        sFilter = sFilter & " OR " & sColmnPrefix & sField & " > " & Format_Date(oErr, sValue, "23:59:00") & ")"
 
                     ElseIf sOperator = ">=" Then
 
@@ -496,7 +496,7 @@ ErrHandler:
 
                     If sOperator = "Not Like" Then
 
-                        If sSpecialField = "" Then
+                        If sValue = "" Then
                             sFilter = sColmnPrefix & sField & " " & sOperator & " '' "
                         Else
                             sFilter = sColmnPrefix & sField & " " & sOperator & " " & snull & "'%" & Replace(sValue, "'", "''") & "%'"
@@ -523,7 +523,7 @@ ErrHandler:
             oErr.Description = Err.Description
             oErr.Number = Err.Number
 
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                                 ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -702,7 +702,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                                     ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -907,7 +907,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                         ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -964,7 +964,7 @@ Format_Date_Err:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1096,7 +1096,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1135,7 +1135,7 @@ ErrHandler:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1176,7 +1176,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1219,7 +1219,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1306,7 +1306,7 @@ ErrHandler:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1462,7 +1462,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1707,7 +1707,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -1837,7 +1837,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -2001,9 +2001,9 @@ ErrHandler:
                                         Case "Current"
                                             iFromDate = Now
                                         Case "Follow up"
-                                            iFromDate = Int(Now) + 1
+                                            iFromDate = DateAdd("d", 1, Today)
                                         Case "Previous"
-                                            iFromDate = Int(Now) - 1
+                                            iFromDate = DateAdd("d", -1, Today)
                                     End Select
                                     iToDate = iFromDate
 
@@ -2011,13 +2011,13 @@ ErrHandler:
                                 Case "Week/s"
                                     Select Case sDOLSign
                                         Case "Current"
-                                            iFromDate = Int(Now) - llTodayDayOfWeek + 1
+                                            iFromDate = DateAdd("d", 1 - llTodayDayOfWeek, Today)
                                         Case "Follow up"
-                                            iFromDate = Int(Now) - llTodayDayOfWeek + 8
+                                            iFromDate = DateAdd("d", 8 - llTodayDayOfWeek, Today)
                                         Case "Previous"
-                                            iFromDate = Int(Now) - llTodayDayOfWeek - 6
+                                            iFromDate = DateAdd("d", -6 - llTodayDayOfWeek, Today)
                                     End Select
-                                    iToDate = Int(iFromDate) + 6
+                                    iToDate = DateAdd("d", 6, iFromDate)
 
                                 Case "Month/s"
                                     Select Case sDOLSign
@@ -2028,7 +2028,7 @@ ErrHandler:
                                         Case "Previous"
                                             iFromDate = DateSerial(lTodayYear, lTodayMonth - 1, 1)
                                     End Select
-                                    iToDate = Int(iFromDate) + 30
+                                    iToDate = DateAdd("d", 30, iFromDate)
 
                                 Case "Year/s"
                                     Select Case sDOLSign
@@ -2074,7 +2074,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
@@ -2171,7 +2171,7 @@ ErrHandler:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Not Err.Number = 1 Then
+            If Not Err.Number = 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & _
                             ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else

@@ -25,7 +25,7 @@ Public Class cMain
         ' No error handler here, so a failed open or move reaches the caller.
         RS.Open(strQuery, oConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic)
 
-        RS.MoveFirst()
+        If RS.RecordCount > 0 Then RS.MoveFirst()
 
         Return RS
     End Function
@@ -86,8 +86,8 @@ l2:
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             ' Error number 1 marks a message set by the application rather than a runtime
-            ' exception.
-            If Err.Number <> 1 Then
+            ' exception; number 0 means the error is held only in oErr.
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -194,7 +194,7 @@ l1:
 
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"

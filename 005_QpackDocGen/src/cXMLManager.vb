@@ -9,6 +9,7 @@ Friend Class cXMLManager
     ''' itemType is used only in the logged error note.
     ''' </summary>
     Function getXMLParams(ByRef oErr As cErr, ByRef paramType As String, ByRef paramVal As String, Optional ByRef itemType As String = "", Optional ByRef sectionId As Int16 = 0) As String
+        On Error GoTo ErrHandler
         Dim ParamQuery, Value As String
         ParamQuery = ""
 
@@ -29,10 +30,11 @@ Friend Class cXMLManager
             Value = .SelectSingleNode(ParamQuery).InnerText
         End With
 
+ErrHandler:
         If (Err.Number <> 0 Or oErr.getNoOfErr > 0) Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 mGlobal.Trace = "Stack Trace: " & Err.GetException.StackTrace.ToString & ". Fail in Command: " & Err.GetException.TargetSite.Name
             Else
                 mGlobal.Trace = "Message custome by System"

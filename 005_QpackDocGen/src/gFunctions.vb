@@ -267,9 +267,9 @@ Public Class gFunctions
                                         End If
                                     End If
                                     If sItemType = "" Then
-                                        strHtmlTable &= "<TD>" & sValue & "</TD>"
+                                        strHtmlTable &= "<TD>" & System.Net.WebUtility.HtmlEncode(sValue) & "</TD>"
                                     Else
-                                        strHtmlTable &= "<TD style=""background-color: " & sItemType & """>" & sValue & "</TD>"
+                                        strHtmlTable &= "<TD style=""background-color: " & sItemType & """>" & System.Net.WebUtility.HtmlEncode(sValue) & "</TD>"
                                     End If
                                 End If
                             End If
@@ -291,7 +291,7 @@ ErrHandler:
 
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " + Err.GetException.StackTrace.ToString() + ". Fail in Command: " + Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -406,7 +406,7 @@ ErrHandler:
         If (oErr.getNoOfErr > 0) Or (Err.Number <> 0) Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " + Err.GetException.StackTrace.ToString() + ". Fail in Command: " + Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -593,7 +593,7 @@ ErrHandler:
         If (oErr.getNoOfErr > 0) Or (Err.Number <> 0) Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " + Err.GetException.StackTrace.ToString() + ". Fail in Command: " + Err.GetException.TargetSite.Name
             Else
                 Trace = "Message custome by System"
@@ -640,6 +640,8 @@ end_procedure:
             sDefRelIDs = ""
             sRelIDs = ""
             IDs = ""
+            LastType = ""
+            LastID = 0
             RS.Filter = "Obj_source='" & CurKey & "'"
             RS.Sort = "ObjType,Original_id"
             While Not (RS.EOF)

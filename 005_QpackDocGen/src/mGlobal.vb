@@ -100,9 +100,10 @@ L0:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            ' Number 1 is the value this module sets by hand in Initial_app. For it no exception
-            ' stack trace is read, and a fixed text is logged instead.
-            If Err.Number <> 1 Then
+            ' Number 1 is the value this module sets by hand in Initial_app. For it, and for an
+            ' error held only in oErr (number 0), no exception stack trace is read, and a fixed
+            ' text is logged instead.
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & _
                     "Fail in Command: " & Err.GetException().TargetSite.Name
             Else
@@ -147,7 +148,7 @@ L0:
             ' method name and user text rather than replacing them.
             oErr.Description = oErr.Description & "\" & Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & _
                     "Fail in Command: " & Err.GetException().TargetSite.Name
             Else
@@ -185,7 +186,7 @@ L0:
         If (Err.Number <> 0) Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & _
                     "Fail in Command: " & Err.GetException().TargetSite.Name
             Else
@@ -273,7 +274,7 @@ L0:
         If oErr.getNoOfErr > 0 Or Err.Number <> 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & _
                     "Fail in Command: " & Err.GetException().TargetSite.Name
             Else
@@ -300,8 +301,8 @@ L0:
         If RS.RecordCount = 0 Then Return ltValue
         RS.MoveFirst()
         While Not RS.EOF
-            If Trim(RS.Fields(comparisonColumn).Value) = comparisonText Then
-                ltValue = HandleNullVar(oErr, Trim(RS.Fields(dataColumn).Value))
+            If HandleNullVar(oErr, RS.Fields(comparisonColumn).Value) = comparisonText Then
+                ltValue = HandleNullVar(oErr, RS.Fields(dataColumn).Value)
                 ' The cursor is put back on the first record before every normal return, so
                 ' callers can scan the same recordset again.
                 RS.MoveFirst()
@@ -315,7 +316,7 @@ L0:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & _
                     "Fail in Command: " & Err.GetException().TargetSite.Name
             Else
@@ -391,8 +392,8 @@ L0:
         ' Parent then moves one level up, and all files are looked for there.
         App_Directory_Parent = System.IO.Directory.GetParent(System.AppDomain.CurrentDomain.BaseDirectory).Parent.FullName + "\"
         ' Collapses the doubled separator produced when the parent is a drive root and "\" is
-        ' appended.
-        App_Directory_Parent = Replace(App_Directory_Parent, "\\", "\")
+        ' appended; the leading "\\" of a network share path is kept.
+        App_Directory_Parent = Left(App_Directory_Parent, 2) & Replace(Mid(App_Directory_Parent, 3), "\\", "\")
         oErr.LogFilePath = App_Directory_Parent + "docgen.log"
         sXMLFileName = App_Directory_Parent + "qpack.xml"
         'Verify the presence of the XLM file
@@ -436,7 +437,7 @@ L1:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & _
                     "Fail in Command: " & Err.GetException().TargetSite.Name
             Else
@@ -473,7 +474,7 @@ L0:
         If Err.Number <> 0 Or oErr.getNoOfErr > 0 Then
             oErr.Description = Err.Description
             oErr.Number = Err.Number
-            If Err.Number <> 1 Then
+            If Err.Number <> 1 And Err.Number <> 0 Then
                 Trace = "Stack Trace: " & Err.GetException().StackTrace.ToString() & ". " & _
                     "Fail in Command: " & Err.GetException().TargetSite.Name
             Else

@@ -62,7 +62,8 @@ Public Module mdlPastFunction
 
     ''' <summary>
     ''' Returns the whole CF_HTML block decoded as UTF-8, with its header lines and offsets. Returns
-    ''' "" when no HTML is on the clipboard. Returns Nothing if the clipboard cannot be opened.
+    ''' "" when no HTML is on the clipboard. Returns Nothing if the clipboard cannot be opened or
+    ''' its data cannot be read.
     ''' </summary>
     Public Function Get_Real_Data_From_Clipboard(ByVal intHandle As IntPtr) As String
         ' A failed step falls through to the next line, so the unlock and close still run after a
@@ -87,13 +88,17 @@ Public Module mdlPastFunction
 
                 'Marshal.Copy(Source, Destination, Start Pointer, Length)
                 Marshal.Copy(ptrClipboard, byteClip, CLng(0), Fix(ui32Size))
+                ' A step that failed, such as a copy from a handle the clipboard no longer holds,
+                ' leaves its error number here.
+                Dim bCopied As Boolean = (Err.Number = 0)
 
                 ' The handle belongs to the clipboard. It is only unlocked here, not freed, and
                 ' the clipboard is closed after the unlock.
                 GlobalUnlock(hClipboard)
                 CloseClipboard()
 
-                '' Return clipboard
+                '' Return clipboard, or Nothing when its data could not be read
+                If Not bCopied Then Return Nothing
                 Return Encoding.UTF8.GetString(byteClip)
             End If
         Else
