@@ -106,6 +106,12 @@ Public Class DocGenTests
         Assert.Contains("Not Found data in user (Id=99)", added)
         Assert.DoesNotContain("Object reference not set", added)
         Assert.Contains("<b>Error Message: </b>User not found!", gen.GenerateDoc(6))
+        ' A section missing one of its settings is logged by the lookup that missed it.
+        logged = New IO.FileInfo(log).Length
+        TestDb.Exec("update users set user_preview = replace(user_preview, '<level>3</level>', '') where id = 7")
+        Assert.Contains("Error Caught", gen.GenerateDoc(7))
+        Assert.Contains("note:Failed in get XML value for SectionParams, level", IO.File.ReadAllText(log).Substring(CInt(logged)))
+        TestDb.Exec("update users set user_preview = replace(user_preview, '<sourceID>', '<level>3</level><sourceID>') where id = 7")
         ' A tree with no items gives its own message rather than a null reference.
         TestDb.Exec("delete from objects_ver_view where id >= 20")
         Assert.Contains("<b>Error Message: </b>No found any data (Ver: 1 SourceID: 20 LimitLevel: 3)", gen.GenerateDoc(7))
