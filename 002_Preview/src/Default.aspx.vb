@@ -60,6 +60,8 @@ Partial Public Class _Default
         DocName = Now.ToString("yyyyMMddHHmmssfff")
         Dim rRedirectTo As String
         Dim ck As HttpCookie
+        ' Each user has a slot of their own, so a document goes only to the user it was made for.
+        Dim sFileSlot As String = "file" & Request("UserID")
 
         Try
             ck = New HttpCookie("QPackUserID")
@@ -67,10 +69,9 @@ Partial Public Class _Default
             ck.Value = Request("UserID")
             ck.Expires = DateTime.Now.AddYears(1)
             Response.Cookies.Add(ck)
-            ' Each user has a slot of their own, so a document goes only to the user it was made for.
-            If Not String.IsNullOrEmpty(Application("file" & Request("UserID"))) Then
-                rRedirectTo = Application("file" & Request("UserID"))
-                Application.Item("file" & Request("UserID")) = String.Empty
+            If Not String.IsNullOrEmpty(Application(sFileSlot)) Then
+                rRedirectTo = Application(sFileSlot)
+                Application.Item(sFileSlot) = String.Empty
                 Response.Redirect(rRedirectTo, True)
             End If
 
@@ -83,7 +84,7 @@ Partial Public Class _Default
             If isOK = False And rID = 0 Then Throw New Exception("User id is not valid")
 
             Response.AddHeader("Refresh", 1)
-            Application.Item("file" & Request("UserID")) = String.Empty
+            Application.Item(sFileSlot) = String.Empty
             Call WriteWaitScr()
             Dim id1 As String = ""
             DocContents = DocObj.GenerateDoc(rID, id1).ToString
@@ -92,7 +93,7 @@ Partial Public Class _Default
                 Directory.CreateDirectory(Request.PhysicalApplicationPath + "\Users\" & id1)
             End If
             File.WriteAllText(Request.PhysicalApplicationPath + "\Users\" & id1 + "\QPackDoc" + DocName + ".Html", DocContents.ToString, System.Text.Encoding.UTF8)
-            Application.Item("file" & Request("UserID")) = "Users\" & id1 & "\QPackDoc" + DocName + ".Html"
+            Application.Item(sFileSlot) = "Users\" & id1 & "\QPackDoc" + DocName + ".Html"
 
         Catch ex As Exception
             Throw ex

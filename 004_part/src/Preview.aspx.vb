@@ -48,6 +48,8 @@ Public Class _Preview
 
         Dim strFolderName As String
         strFolderName = Now.ToString("yyyyMMddHHmmssfff")
+        ' Each user has a slot of their own, so a document goes only to the user it was made for.
+        Dim sFileSlot As String = "file" & Request("UserID")
 
         Try
 
@@ -58,11 +60,10 @@ Public Class _Preview
             cok.Expires = DateTime.Now.AddYears(1)
             Response.Cookies.Add(cok)
 
-            ' Each user has a slot of their own, so a document goes only to the user it was made for.
-            If Not String.IsNullOrEmpty(CStr(Application.Item("file" & Request("UserID")))) Then
+            If Not String.IsNullOrEmpty(CStr(Application.Item(sFileSlot))) Then
                 Dim tmp_URL As String
-                tmp_URL = CStr(Application.Item("file" & Request("UserID")))
-                Application.Item("file" & Request("UserID")) = String.Empty
+                tmp_URL = CStr(Application.Item(sFileSlot))
+                Application.Item(sFileSlot) = String.Empty
                 Response.Redirect(tmp_URL, True)
             End If
 
@@ -78,7 +79,7 @@ Public Class _Preview
             End If
 
             Response.AddHeader("Refresh", 1)
-            Application.Item("file" & Request("UserID")) = String.Empty
+            Application.Item(sFileSlot) = String.Empty
             WriteWaitScr()
             Dim strUserFolderName As String
             strUserFolderName = ""
@@ -94,7 +95,7 @@ Public Class _Preview
 
             [System].IO.File.WriteAllText(Request.PhysicalApplicationPath & "\Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html", HTML.ToString(), [System].Text.Encoding.UTF8)
 
-            Application.Item("file" & Request("UserID")) = "Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html"
+            Application.Item(sFileSlot) = "Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html"
 
         Catch ex As Exception
             Throw ex
