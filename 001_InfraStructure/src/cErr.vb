@@ -391,18 +391,12 @@ Err_View_Form:
 
         On Error GoTo Err_Handler
         Dim curr_node As String
-        Dim key1 As Object
         Dim i As Int16
         Dim str As String
         Dim LogMng As New cLogManager
         frmERR.tvMain.Nodes.Clear()
         For i = 1 To getNoOfErr
-            key1 = "key" + CStr(i)
-            If (i = 1) Then
-                curr_node = key1
-            Else
-                curr_node = "key" & i
-            End If
+            curr_node = "key" & i
             ' One node an entry, with its fields below it.
             With frmERR.tvMain.Nodes.Add(curr_node, errLog(i).mClassName & "." & errLog(i).mMethodName & ": " & errLog(i).mDescription)
                 .Nodes.Add(curr_node & "num", "Number: " & errLog(i).mNumber)
@@ -428,7 +422,6 @@ Err_Handler:
 
         Dim idx As Int16
         Dim str, ParamValue As String
-        Dim RecSet As New adodb.Recordset
 
         ' Params are zero-based: params(0) fills "#0", params(1) fills "#1", and so on.
         For idx = 0 To UBound(params)

@@ -36,7 +36,7 @@ Public Class cLogManager
 
         Dim ix As Short
         Dim classNameInfo, methodNameInfo, errDescInfo, errNumInfo, userDefinedInfo, dateTimeInfo As Object
-        Dim Delimeter As Object
+        Dim errEntry As Object
 
         ' Entries are written from the highest index down to 1. If getNoOfErr is 0, only the
         ' opened and closed markers are written.
@@ -52,14 +52,14 @@ Public Class cLogManager
 
             ' This makes a six-line block joined by CRLF. WriteLine ends the last line, and the
             ' blank WriteLine after it separates one entry from the next.
-            Delimeter = classNameInfo & vbCrLf & _
-                        methodNameInfo & vbCrLf & _
-                        errDescInfo & vbCrLf & _
-                        errNumInfo & vbCrLf & _
-                        userDefinedInfo & vbCrLf & _
-                        dateTimeInfo
+            errEntry = classNameInfo & vbCrLf & _
+                       methodNameInfo & vbCrLf & _
+                       errDescInfo & vbCrLf & _
+                       errNumInfo & vbCrLf & _
+                       userDefinedInfo & vbCrLf & _
+                       dateTimeInfo
 
-            tsm.WriteLine(Delimeter)
+            tsm.WriteLine(errEntry)
             tsm.WriteLine()
         Next ix
 
@@ -297,7 +297,7 @@ procEH:
 
         Dim ix As Short
         Dim classNameInfo, methodNameInfo, errDescInfo, errNumInfo, userDefinedInfo, dateTimeInfo As Object
-        Dim Delimeter As Object
+        Dim errEntry As Object
 
         For ix = oErr.getNoOfErr To 1 Step -1
             classNameInfo = "CLASS/MODULE/FORM NAME: " & oErr.ReadNextErr(ix).mClassName
@@ -307,14 +307,14 @@ procEH:
             userDefinedInfo = "USER DEFINED MESSAGE: " & oErr.ReadNextErr(ix).mUserDesc
             dateTimeInfo = "DATE & TIME: " & oErr.ReadNextErr(ix).mTime
 
-            Delimeter = classNameInfo & vbCrLf & _
-                        methodNameInfo & vbCrLf & _
-                        errDescInfo & vbCrLf & _
-                        errNumInfo & vbCrLf & _
-                        userDefinedInfo & vbCrLf & _
-                        dateTimeInfo
+            errEntry = classNameInfo & vbCrLf & _
+                       methodNameInfo & vbCrLf & _
+                       errDescInfo & vbCrLf & _
+                       errNumInfo & vbCrLf & _
+                       userDefinedInfo & vbCrLf & _
+                       dateTimeInfo
 
-            tsm.WriteLine(Delimeter)
+            tsm.WriteLine(errEntry)
             tsm.WriteLine()
         Next ix
 

@@ -80,7 +80,7 @@ Friend Class frmERR
 					.Left = 10
 					If Width + 20 > MaxMsgBoxWidth Then
 						.Width = 480
-						Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * 500))
+						Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * MaxMsgBoxWidth))
 					Else
 						If Width + 20 > (ButtonWidth + 20) * (UBound(ButtonCaptions) + 1) Then
 							Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * (Width + 20)))
@@ -94,7 +94,7 @@ Friend Class frmERR
 					.Left = 52
 					If Width + 62 > MaxMsgBoxWidth Then
 						.Width = 438
-						Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * 500))
+						Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * MaxMsgBoxWidth))
 					Else
 						If Width + 62 > (ButtonWidth + 20) * (UBound(ButtonCaptions) + 1) Then
 							Me.Width = VB6.TwipsToPixelsX((VB6.TwipsPerPixelX * (Width + 62)))
@@ -198,7 +198,6 @@ Friend Class frmERR
 	Private Sub cmdButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdButton.Click
 		Dim Index As Short = cmdButton.GetIndex(eventSender)
 		Dim Temp As String
-        Dim Temp2 As Integer ' dynamically resizing message box...
         Dim curh As Short
 		
 		Temp = cmdButton.Item(Index).Text
