@@ -54,7 +54,6 @@ Partial Public Class _Default
         Dim DocName As String
         Dim DocObj As cDocGenMain
         Dim DocContents As String = ""
-        Dim DocRepoRef As String
         Dim rID As Integer = 0
         Dim isOK As Boolean = False
         DocName = Now.ToString("yyyyMMddHHmmssfff")
@@ -79,21 +78,21 @@ Partial Public Class _Default
 
             If String.IsNullOrEmpty(Request("UserID")) Then Throw New Exception("User id is not valid")
 
-            isOK = Integer.TryParse(Request("UserID").ToString, rID)
+            isOK = Integer.TryParse(Request("UserID"), rID)
 
             If isOK = False And rID = 0 Then Throw New Exception("User id is not valid")
 
             Response.AddHeader("Refresh", 1)
             Application.Item(sFileSlot) = String.Empty
             Call WriteWaitScr()
-            Dim id1 As String = ""
-            DocContents = DocObj.GenerateDoc(rID, id1).ToString
+            Dim UserName As String = ""
+            DocContents = DocObj.GenerateDoc(rID, UserName)
 
-            If Directory.Exists(Request.PhysicalApplicationPath + "\Users\" & id1) = False Then
-                Directory.CreateDirectory(Request.PhysicalApplicationPath + "\Users\" & id1)
+            If Directory.Exists(Request.PhysicalApplicationPath + "\Users\" & UserName) = False Then
+                Directory.CreateDirectory(Request.PhysicalApplicationPath + "\Users\" & UserName)
             End If
-            File.WriteAllText(Request.PhysicalApplicationPath + "\Users\" & id1 + "\QPackDoc" + DocName + ".Html", DocContents.ToString, System.Text.Encoding.UTF8)
-            Application.Item(sFileSlot) = "Users\" & id1 & "\QPackDoc" + DocName + ".Html"
+            File.WriteAllText(Request.PhysicalApplicationPath + "\Users\" & UserName + "\QPackDoc" + DocName + ".Html", DocContents, System.Text.Encoding.UTF8)
+            Application.Item(sFileSlot) = "Users\" & UserName & "\QPackDoc" + DocName + ".Html"
 
         Catch ex As Exception
             Throw ex

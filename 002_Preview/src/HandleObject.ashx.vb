@@ -21,7 +21,6 @@ Public Class HandleObject : Inherits System.Web.UI.Page
         Dim DocVsn As Integer = Request.Headers("Version")
         Dim DocGuid As String = ""
         Dim i As Integer = 0
-        Dim Cnt As Integer = 0
         Dim Sec As String = ""
         Dim Trace As String = ""
 
