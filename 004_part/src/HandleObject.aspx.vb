@@ -21,9 +21,9 @@ Public Class HandleObject
         '----------------------------------------
         Response.Expires = -1000
 
-        Dim strT As String
-        Dim lngT As Integer
-        Dim blnT As Boolean
+        Dim strFields As String
+        Dim lngField As Integer
+        Dim blnResult As Boolean
         Dim strNewText As String
 
 
@@ -39,18 +39,16 @@ Public Class HandleObject
 
 
         strNewText = ""
-        lngT = 0
-
-        lngT = 0
-        strT = ""
+        lngField = 0
+        strFields = ""
         Select Case Request.Headers.Item("action")
             Case "Status"
-                blnT = oQPack.isObjectLock(lngUserID, lngID)
-                Response.Write(blnT & "|" & strNewText)
+                blnResult = oQPack.isObjectLock(lngUserID, lngID)
+                Response.Write(blnResult & "|" & strNewText)
 
             Case "Lock"
-                blnT = oQPack.LockObject(lngID, lngUserID, strNewText)
-                Response.Write(blnT)
+                blnResult = oQPack.LockObject(lngID, lngUserID, strNewText)
+                Response.Write(blnResult)
 
             Case "GetField"
                 Dim strField As String
@@ -58,27 +56,27 @@ Public Class HandleObject
                 strReturn = ""
                 strField = Request.Headers.Item("Field")
                 strReturn = oQPack.getField(lngID, strField)
-                Response.Write(blnT & "|" & strReturn)
+                Response.Write(blnResult & "|" & strReturn)
 
             Case "Save"
                 Dim lngFields As Integer
                 lngFields = Request.Headers.Item("Fields")
 
-                For lngT = 0 To lngFields
-                    strT = strT & "!!N$ew_Sp$lit!!" & Request.Headers.Item("Field" & lngT)
+                For lngField = 0 To lngFields
+                    strFields = strFields & "!!N$ew_Sp$lit!!" & Request.Headers.Item("Field" & lngField)
                 Next
-                blnT = oQPack.SaveObject(lngID, lngUserID, strT)
-                Response.Write(blnT)
+                blnResult = oQPack.SaveObject(lngID, lngUserID, strFields)
+                Response.Write(blnResult)
 
             Case "Unlock"
                 Dim lngFields As Integer
                 lngFields = Request.Headers.Item("Fields")
 
-                For lngT = 0 To lngFields
-                    strT = strT & "!!N$ew_Sp$lit!!" & Request.Headers.Item("Field" & lngT)
+                For lngField = 0 To lngFields
+                    strFields = strFields & "!!N$ew_Sp$lit!!" & Request.Headers.Item("Field" & lngField)
                 Next
-                blnT = oQPack.Unlock(lngID, lngUserID, strT, strNewText)
-                Response.Write(blnT)
+                blnResult = oQPack.Unlock(lngID, lngUserID, strFields, strNewText)
+                Response.Write(blnResult)
 
             Case "UserID"
                 Dim strUser As String

@@ -28,7 +28,7 @@ Public Class _Preview
         objErr = Server.GetLastError().GetBaseException()
         ' Compose an error message to notify the user.
         strError = "<b>Error Caught in Document Generator</b><hr><br><br>" + "<b>Error in: </b>" + Server.HtmlEncode(Request.Url.ToString()) + "<br>" + "<b>Error Message: </b>" + Server.HtmlEncode(objErr.Message.ToString()) + "<br><b>Stack Trace:</b><br>" + Server.HtmlEncode(CStr(objErr.StackTrace))
-        Response.Write(strError.ToString())
+        Response.Write(strError)
         Server.ClearError()
     End Sub
 
@@ -39,15 +39,15 @@ Public Class _Preview
         'Generate document
         '----------------------------------------
         Dim HTML As String
-        Dim i As Integer
+        Dim intUserID As Integer
         Dim blnIn As Boolean
 
         HTML = ""
-        i = 0
+        intUserID = 0
         blnIn = False
 
-        Dim strFolderName As String
-        strFolderName = Now.ToString("yyyyMMddHHmmssfff")
+        Dim strDocName As String
+        strDocName = Now.ToString("yyyyMMddHHmmssfff")
         ' Each user has a slot of their own, so a document goes only to the user it was made for.
         Dim sFileSlot As String = "file" & Request("UserID")
 
@@ -72,9 +72,9 @@ Public Class _Preview
                 Throw New Exception("User id is not valid")
             End If
 
-            blnIn = Int32.TryParse(CStr(Request("UserID")).ToString, i)
+            blnIn = Int32.TryParse(Request("UserID"), intUserID)
 
-            If Not blnIn And i = 0 Then
+            If Not blnIn And intUserID = 0 Then
                 Throw New Exception("User id is not valid")
             End If
 
@@ -83,7 +83,7 @@ Public Class _Preview
             WriteWaitScr()
             Dim strUserFolderName As String
             strUserFolderName = ""
-            HTML = QpackDoc.GenerateDoc(i, strUserFolderName).ToString()
+            HTML = QpackDoc.GenerateDoc(intUserID, strUserFolderName)
 
 
             'Creates the user folder
@@ -93,9 +93,9 @@ Public Class _Preview
 
             End If
 
-            [System].IO.File.WriteAllText(Request.PhysicalApplicationPath & "\Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html", HTML.ToString(), [System].Text.Encoding.UTF8)
+            [System].IO.File.WriteAllText(Request.PhysicalApplicationPath & "\Users\" & strUserFolderName & "\QPackDoc" & strDocName & ".Html", HTML, [System].Text.Encoding.UTF8)
 
-            Application.Item(sFileSlot) = "Users\" & strUserFolderName & "\QPackDoc" & strFolderName & ".Html"
+            Application.Item(sFileSlot) = "Users\" & strUserFolderName & "\QPackDoc" & strDocName & ".Html"
 
         Catch ex As Exception
             Throw ex

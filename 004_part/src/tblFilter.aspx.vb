@@ -21,7 +21,7 @@ Public Class tblFilter
         objErr = Server.GetLastError().GetBaseException()
         ' Compose an error message to notify the user 
         strError = "<b>Error Caught in Page_Error event</b><hr><br><br>" + "<b>Error in: </b>" + Server.HtmlEncode(Request.Url.ToString()) + "<br>" + "<b>Error Message: </b>" + Server.HtmlEncode(objErr.Message.ToString()) + "<br><b>Stack Trace:</b><br>" + Server.HtmlEncode(CStr(objErr.StackTrace))
-        Response.Write(strError.ToString())
+        Response.Write(strError)
         Server.ClearError()
         Response.End()
     End Sub
@@ -42,13 +42,13 @@ Public Class tblFilter
                 Throw New Exception("The version id not found")
             End If
 
-            blnParse = Int32.TryParse(Request("FID").ToString, lngFilterID)
+            blnParse = Int32.TryParse(Request("FID"), lngFilterID)
 
             If Not blnParse And lngFilterID = 0 Then
                 Throw New Exception("Filter ID is not valid")
             End If
 
-            blnParse = Int32.TryParse(Request("VID").ToString, lngVersion)
+            blnParse = Int32.TryParse(Request("VID"), lngVersion)
 
             If Not blnParse And lngVersion = 0 Then
                 Throw New Exception("Version ID is not valid")
