@@ -158,9 +158,8 @@ Catch_Err:
 
 ' Reached from every exit path, including the early return for a lock already held.
 Close_Conn:
-        ' A state of 1 is the ADODB open state. Closing is skipped for a connection that is
-        ' already closed.
-        If oParams.oConn.State = 1 Then
+        ' Closing is skipped for a connection that is already closed.
+        If oParams.oConn.State = ADODB.ObjectStateEnum.adStateOpen Then
             oParams.oConn.Close()
         End If
     End Function
@@ -275,7 +274,7 @@ Catch_Err:
             oLogManager.PopLogFile(oErr)
             oErr.Clear()
         End If
-        If oParams.oConn.State = 1 Then
+        If oParams.oConn.State = ADODB.ObjectStateEnum.adStateOpen Then
             oParams.oConn.Close()
         End If
     End Function
@@ -378,7 +377,7 @@ Catch_Err:
             oLogManager.PopLogFile(oErr)
             oErr.Clear()
         End If
-        If oParams.oConn.State = 1 Then
+        If oParams.oConn.State = ADODB.ObjectStateEnum.adStateOpen Then
             oParams.oConn.Close()
         End If
     End Function
@@ -409,7 +408,7 @@ Catch_Err:
             oLogManager.PopLogFile(oErr)
             oErr.Clear()
         End If
-        If oParams.oConn.State = 1 Then
+        If oParams.oConn.State = ADODB.ObjectStateEnum.adStateOpen Then
             oParams.oConn.Close()
         End If
 

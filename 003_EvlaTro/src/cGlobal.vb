@@ -59,8 +59,8 @@ Public Sub Open_connection(ByRef oParam As cParams)
     ' GetConn reports into oErr itself, so jumping past L1 leaves that entry as the only record of
     ' the failure.
     If oErr.getNoOfErr > 0 Then GoTo CleanUp
-    ' State 0 is adStateClosed, so a connection that is already open is left as it is.
-    If oParam.oConn.State = 0 Then
+    ' A connection that is already open is left as it is.
+    If oParam.oConn.State = ADODB.ObjectStateEnum.adStateClosed Then
         oParam.oConn.Open()
     End If
 L1:

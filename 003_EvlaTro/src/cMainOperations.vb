@@ -43,7 +43,7 @@ PROC_ERR:
             oErr.Push()
         End If
 
-        If oParams.oConn.State = 1 Then oParams.oConn.Close()
+        If oParams.oConn.State = ObjectStateEnum.adStateOpen Then oParams.oConn.Close()
     End Function
 
     Public Function getObjParamFrmDB(ByVal objID As Integer, ByVal UserID As Integer) As String
@@ -73,7 +73,7 @@ PROC_ERR:
 
         sRes = "|-+SP|gProjectID|+SP|" & rs.Fields("project_id").Value & _
                 "|-+SP|gViewVersion|+SP|" & rs.Fields("obj_version").Value & _
-                "|-+SP|gApplicationType|+SP|" & IIf(Mid(rs.Fields("Obj_key").Value, 1, 2) = "MR", 1, 0) & _
+                "|-+SP|gApplicationType|+SP|" & IIf(Mid(rs.Fields("Obj_key").Value, 1, 2) = "MR", APPLICATIONTYPE_MRD, APPLICATIONTYPE_APP) & _
                 "|-+SP|gUserLoggedInID|+SP|" & UserID & _
                 "|-+SP|sArrSolutionVersions|+SP|24-6,188-11" & _
                 "|-+SP|gSolutionID|+SP|0" & _
@@ -105,7 +105,7 @@ PROC_ERR:
             oErr.Push()
         End If
 
-        If oParams.oConn.State = 1 Then oParams.oConn.Close()
+        If oParams.oConn.State = ObjectStateEnum.adStateOpen Then oParams.oConn.Close()
 
     End Function
 
@@ -167,7 +167,7 @@ PROC_ERR:
             oErr.Push()
         End If
 
-        If oParams.oConn.State = 1 Then oParams.oConn.Close()
+        If oParams.oConn.State = ObjectStateEnum.adStateOpen Then oParams.oConn.Close()
 
     End Sub
 
@@ -251,7 +251,7 @@ PROC_ERR:
             oErr.Push()
         End If
 
-        If oParams.oConn.State = 1 Then oParams.oConn.Close()
+        If oParams.oConn.State = ObjectStateEnum.adStateOpen Then oParams.oConn.Close()
     End Function
 
     Public Function uptFrmDB2XML(ByVal sXml As String, ByVal m_objID As Integer) As String
@@ -306,7 +306,7 @@ PROC_ERR:
             oErr.Push()
         End If
 
-        If oParams.oConn.State = 1 Then oParams.oConn.Close()
+        If oParams.oConn.State = ObjectStateEnum.adStateOpen Then oParams.oConn.Close()
 
     End Function
 
@@ -394,7 +394,7 @@ PROC_ERR:
             oErr.Push()
         End If
 
-        If oParams.oConn.State = 1 Then oParams.oConn.Close()
+        If oParams.oConn.State = ObjectStateEnum.adStateOpen Then oParams.oConn.Close()
 
     End Function
 
@@ -524,7 +524,7 @@ PROC_EXIT:
         Perm = New cPermission
         DataLayer = New cDataLayer
 
-        If oParams.gApplicationType = 1 Then
+        If oParams.gApplicationType = APPLICATIONTYPE_MRD Then
             iUserGroup = oParams.gMRDGroupID
         Else
             oParams.gUserGroup = DataLayer.Get_User_Group(oParams, vo.Project_id, oParams.gUserLoggedInID)
