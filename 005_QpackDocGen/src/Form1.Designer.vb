@@ -20,7 +20,7 @@ Partial Class Form1
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.btnTable = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnNodeData = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
         'btnTable
@@ -32,21 +32,21 @@ Partial Class Form1
         Me.btnTable.Text = "Table"
         Me.btnTable.UseVisualStyleBackColor = True
         '
-        'Button1
+        'btnNodeData
         '
-        Me.Button1.Location = New System.Drawing.Point(181, 149)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(88, 50)
-        Me.Button1.TabIndex = 1
-        Me.Button1.Text = "Node Data"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnNodeData.Location = New System.Drawing.Point(181, 149)
+        Me.btnNodeData.Name = "btnNodeData"
+        Me.btnNodeData.Size = New System.Drawing.Size(88, 50)
+        Me.btnNodeData.TabIndex = 1
+        Me.btnNodeData.Text = "Node Data"
+        Me.btnNodeData.UseVisualStyleBackColor = True
         '
         'Form1
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(292, 266)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnNodeData)
         Me.Controls.Add(Me.btnTable)
         Me.Name = "Form1"
         Me.Text = "Form1"
@@ -54,6 +54,6 @@ Partial Class Form1
 
     End Sub
     Friend WithEvents btnTable As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnNodeData As System.Windows.Forms.Button
 
 End Class

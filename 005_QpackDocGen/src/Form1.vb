@@ -9,7 +9,7 @@ Friend Class Form1
         Dim myTable As String = gFunc.GetHTMLFilter(5, 4, True)
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnNodeData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNodeData.Click
         Dim ColVal As String
         Dim m As New cMain()
         ' ColVal is passed with no value set and is not read afterwards.

@@ -113,7 +113,7 @@ Partial Friend Class cDataLayer
                     ' Labels each union branch with the item's name in the FilterBy column.
                     sListItemDescs(lSource) = "(select obj_name from objects where id=" & oFuncs.Get_Object_ID(oErr, sItemVal) & ")"
                 Next
-                If lSolutionID > 0 Then rsProj.Filter = 0
+                If lSolutionID > 0 Then rsProj.Filter = ADODB.FilterGroupEnum.adFilterNone
             End If
         End If
 

@@ -2,7 +2,6 @@ Imports ADODB
 Imports System.Globalization
 Imports System.Windows.Forms
 Imports MSXML2
-Imports InfraStructure.Interfaces
 
 
 Partial Friend Class cDataLayer

@@ -309,7 +309,7 @@ FinallyHandler:
         rsFilter = Nothing
         rsData = Nothing
         rsLastLevelTypeIDs = Nothing
-        gRsFillCombo.Filter = 0
+        gRsFillCombo.Filter = FilterGroupEnum.adFilterNone
         DataLayer = Nothing
         gc = Nothing
         tblColumns = Nothing
@@ -630,7 +630,7 @@ end_procedure:
         On Error GoTo ErrHandler
         Dim oData As New cDataLayer
         Dim rsOriginalID As New ADODB.Recordset
-        RS.Filter = 0
+        RS.Filter = FilterGroupEnum.adFilterNone
         If RS.RecordCount = 0 Then GoTo end_procedure
         If UBound(arrSourceKey) = 0 And arrSourceKey(0) = "" Then GoTo end_procedure
         For i = LBound(arrSourceKey) To UBound(arrSourceKey)
@@ -711,7 +711,7 @@ end_procedure:
             If sDefRelIDs <> "" Or sRelIDs <> "" Then
                 If sDefRelIDs = "" Then sDefRelIDs = "0"
                 If sRelIDs = "" Then sRelIDs = "0"
-                rsOriginalID = oData.Get_OBJECTS_VER_VIEW_ByOriginalID_2(oErr, oConn, sVersions, sDefRelIDs, sRelIDs)
+                rsOriginalID = oData.Get_OBJECTS_VER_VIEW_ByOriginalID_In_Other_Versions(oErr, oConn, sVersions, sDefRelIDs, sRelIDs)
                 If oErr.getNoOfErr > 0 Then Exit For
                 rsOriginalID.Filter = "ItemCount=0"
                 While Not (rsOriginalID.EOF)
@@ -744,7 +744,7 @@ ErrHandler:
         End If
 
 end_procedure:
-        RS.Filter = 0
+        RS.Filter = FilterGroupEnum.adFilterNone
         RS.Sort = ""
     End Sub
 

@@ -351,7 +351,7 @@ errHandler:
         rs = Nothing
     End Function
 
-    Public Function Get_OBJECTS_VER_VIEW_ByOriginalID_2(ByRef oErr As InfraStructure.cErr, ByRef oConn As ADODB.Connection, ByVal sVersions As String, ByVal sDefectIDs As String, ByVal sObjectIDs As String) As ADODB.Recordset
+    Public Function Get_OBJECTS_VER_VIEW_ByOriginalID_In_Other_Versions(ByRef oErr As InfraStructure.cErr, ByRef oConn As ADODB.Connection, ByVal sVersions As String, ByVal sDefectIDs As String, ByVal sObjectIDs As String) As ADODB.Recordset
         On Error GoTo errHandler
         Dim rs As ADODB.Recordset
         rs = New ADODB.RecordsetClass
@@ -375,14 +375,14 @@ errHandler:
         rs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
         rs.Open(sQry, oConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic)
         rs.ActiveConnection = Nothing
-        Get_OBJECTS_VER_VIEW_ByOriginalID_2 = rs
+        Get_OBJECTS_VER_VIEW_ByOriginalID_In_Other_Versions = rs
 errHandler:
         If Err.Number <> 0 Then
             'Display the errors if happen
             oErr.Description = Err.Description
             oErr.Number = Err.Number
             oErr.ClassName = CLASS_NAME
-            oErr.MethodName = "Get_OBJECTS_VER_VIEW_ByOriginalID_2"
+            oErr.MethodName = "Get_OBJECTS_VER_VIEW_ByOriginalID_In_Other_Versions"
             oErr.UserDesc = "Failed to get object relations."
             oErr.Time = Now
             oErr.Severity = MsgBoxStyle.Critical

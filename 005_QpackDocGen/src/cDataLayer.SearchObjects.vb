@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports ADODB
-Imports InfraStructure.Dal
 
 Partial Friend Class cDataLayer
 

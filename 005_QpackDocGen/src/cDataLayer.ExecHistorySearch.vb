@@ -225,7 +225,7 @@ Partial Friend Class cDataLayer
 
                 End If
             Next
-            gRSTestParameters.Filter = 0
+            gRSTestParameters.Filter = ADODB.FilterGroupEnum.adFilterNone
             ReDim arrSpliped(0)
         End If
         sSQL = " Select " & sRunParamPrefix & sSQL & sTestCaseSQL & sFilterGroupID & sFilterExec
@@ -456,7 +456,7 @@ ErrHandler:
             oErr.Push()
         End If
 
-        gRSTestParameters.Filter = 0
+        gRSTestParameters.Filter = ADODB.FilterGroupEnum.adFilterNone
         rs = Nothing
         doc = Nothing
         oNode = Nothing
