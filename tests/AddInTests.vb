@@ -39,10 +39,10 @@ Public Class AddInTests
         Using settings As New frmWSettings
             settings.Show()
             settings.objWebService = proxy
-            settings.TextBox1.Text = "http://127.0.0.1:1/QPackServ.asmx"
+            settings.txtWebServiceUrl.Text = "http://127.0.0.1:1/QPackServ.asmx"
             settings.Update_Button.PerformClick()
             Assert.Contains("refused", settings.Label_Version.Text, StringComparison.OrdinalIgnoreCase)
-            settings.TextBox1.Text = ServiceUrl
+            settings.txtWebServiceUrl.Text = ServiceUrl
             settings.Update_Button.PerformClick()
             Assert.StartsWith("Note! QPackServ stand-in ", settings.Label_Version.Text)
         End Using
@@ -51,7 +51,7 @@ Public Class AddInTests
             toolbar.Show()
             proxy.Url = "http://127.0.0.1:1/old.asmx"
             TestForms.ClickWhenShown("OK", Sub(form)
-                                               Dim box As Control = form.Controls.Find("TextBox1", True).Single()
+                                               Dim box As Control = form.Controls.Find("txtWebServiceUrl", True).Single()
                                                typed = box.Text
                                                box.Text = ServiceUrl
                                            End Sub)

@@ -50,8 +50,8 @@ Public Class frmToolbar
     Private Sub cmdSettings_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdSettings.Click
         Using settings As New frmWSettings
             settings.objWebService = _objQPackWebService
-            settings.TextBox1.Text = _objQPackWebService.Url
-            If settings.ShowDialog(Me) = DialogResult.OK Then _objQPackWebService.Url = settings.TextBox1.Text
+            settings.txtWebServiceUrl.Text = _objQPackWebService.Url
+            If settings.ShowDialog(Me) = DialogResult.OK Then _objQPackWebService.Url = settings.txtWebServiceUrl.Text
         End Using
     End Sub
 End Class

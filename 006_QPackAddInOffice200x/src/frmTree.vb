@@ -33,7 +33,7 @@ Public Class frmTree
             ' call to the webservice for build the tree
             lstTrvTree.AddRange(frmToolbar._objQPackWebService.GetTree(userName, userPWD, verID, ObjID, iLevelDep, Entety))
 
-            If lstTrvTree.Count = 0 Then Throw New Exception("unable to resolve server request in " & frmToolbar._objQPackWebService.Url.ToString)
+            If lstTrvTree.Count = 0 Then Throw New Exception("unable to resolve server request in " & frmToolbar._objQPackWebService.Url)
             ' The server reports failure in the first record.
             If lstTrvTree(0).ErrorStatus = -1 Then Throw CreateErrorException(lstTrvTree(0).ErrorInfo, lstTrvTree(0).ErrorTrace)
 
@@ -70,7 +70,7 @@ Public Class frmTree
     Private Function buildXML(ByVal str() As String) As Xml.XmlDocument
         Dim intLoop As Integer
         Dim lastIndex As Long
-        Dim sDummy As String = ""
+        Dim sParentPath As String = ""
         Dim bFound As Boolean = False
 
         Try
@@ -103,33 +103,33 @@ Public Class frmTree
                     End If
 
                     If sItem(0) > lastIndex Then
-                        ' sDummy holds the slash-joined path of the current line's parent. A
-                        ' deeper line always becomes a child of the previous line, however many
-                        ' levels it jumps.
-                        sDummy = IIf(sDummy <> "", sDummy & "/", "") & sPath
+                        ' sParentPath holds the slash-joined path of the current line's parent.
+                        ' A deeper line always becomes a child of the previous line, however
+                        ' many levels it jumps.
+                        sParentPath = IIf(sParentPath <> "", sParentPath & "/", "") & sPath
 
                         xE1 = xDoc.CreateElement(sItem(1))
                         xE1.InnerText = sItem(2) & "|SP|" & sItem(3) & "|SP|" & sItem(4)
 
-                        docElement = xDoc.SelectSingleNode(sDummy)
+                        docElement = xDoc.SelectSingleNode(sParentPath)
                         docElement.AppendChild(xE1)
 
                         sPath = sItem(1)
                         lastIndex = sItem(0)
 
                     ElseIf sItem(0) < lastIndex Then
-                        Dim tmpStr() As String = Split(sDummy, "/")
-                        sDummy = ""
-                        ' Keeps the first depth-1 segments. Example: sDummy "A/B/C" with a depth-2
-                        ' line keeps "A", so the line is added under A.
+                        Dim tmpStr() As String = Split(sParentPath, "/")
+                        sParentPath = ""
+                        ' Keeps the first depth-1 segments. Example: sParentPath "A/B/C" with a
+                        ' depth-2 line keeps "A", so the line is added under A.
                         For i As Double = 0 To sItem(0) - 2
-                            sDummy = IIf(sDummy <> "", sDummy & "/", "") & tmpStr(i)
+                            sParentPath = IIf(sParentPath <> "", sParentPath & "/", "") & tmpStr(i)
                         Next
 
                         xE1 = xDoc.CreateElement(sItem(1))
                         xE1.InnerText = sItem(2) & "|SP|" & sItem(3) & "|SP|" & sItem(4)
 
-                        docElement = xDoc.SelectSingleNode(sDummy)
+                        docElement = xDoc.SelectSingleNode(sParentPath)
 
                         docElement.AppendChild(xE1)
                         sPath = sItem(1)
@@ -140,7 +140,7 @@ Public Class frmTree
                         xE1 = xDoc.CreateElement(sItem(1))
                         xE1.InnerText = sItem(2) & "|SP|" & sItem(3) & "|SP|" & sItem(4)
 
-                        docElement = xDoc.SelectSingleNode(sDummy)
+                        docElement = xDoc.SelectSingleNode(sParentPath)
                         docElement.AppendChild(xE1)
 
                         lastIndex = sItem(0)
@@ -154,7 +154,7 @@ Looping:    Next
             With ex
                 ' Appends the failing line and the current parent path to Source so the message
                 ' shows where parsing stopped.
-                .Source &= vbCrLf & "Fail on index " & intLoop & ", in the process line: " & str(intLoop) & ". last index was: " & lastIndex & "." & vbCrLf & "Access to path on tree: " & sDummy
+                .Source &= vbCrLf & "Fail on index " & intLoop & ", in the process line: " & str(intLoop) & ". last index was: " & lastIndex & "." & vbCrLf & "Access to path on tree: " & sParentPath
             End With
 
             Throw ex
@@ -201,10 +201,10 @@ Looping:    Next
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         On Error Resume Next
         Dim str As String
-        Dim str0() As String = Split(trvItems.SelectedNode.Tag.ToString, "-")
+        Dim sTagParts() As String = Split(trvItems.SelectedNode.Tag.ToString, "-")
 
         ' Keeps only the digits of the element name. Example: tag "P123-7" gives "123".
-        str = str0(0)
+        str = sTagParts(0)
 
         Dim sb As New Text.StringBuilder
         For i As Integer = 0 To str.Length - 1
@@ -277,17 +277,17 @@ Looping:    Next
         Dim intEnty As Long
         intVerID = 0
         intObjID = 0
-        Dim stTortoise As String = ""
+        Dim sFailMessage As String = ""
 
         intEnty = 5
         Try
-            stTortoise = "Fail to insert this items: verID=" & intVerID & ", objID=" & intObjID & ", Enty=" & intEnty
+            sFailMessage = "Fail to insert this items: verID=" & intVerID & ", objID=" & intObjID & ", Enty=" & intEnty
 
             ' Reloads with the arguments saved by the last GetTree call.
             GetTree(m_userName, m_userPWD, m_verID, m_ObjID, m_iLevelDep, m_Entety)
 
         Catch ex As Exception
-            AddErrorHandlerWithTip(Me, stTortoise, "QPack Tree", ToolTipIcon.Error, 10000, ex)
+            AddErrorHandlerWithTip(Me, sFailMessage, "QPack Tree", ToolTipIcon.Error, 10000, ex)
 
         End Try
     End Sub

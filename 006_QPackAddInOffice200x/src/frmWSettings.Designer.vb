@@ -26,7 +26,7 @@ Partial Class frmWSettings
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel
         Me.Cancel_Button = New System.Windows.Forms.Button
         Me.OK_Button = New System.Windows.Forms.Button
-        Me.TextBox1 = New System.Windows.Forms.TextBox
+        Me.txtWebServiceUrl = New System.Windows.Forms.TextBox
         Me.chkTimeout = New System.Windows.Forms.CheckBox
         Me.NumericTOUT = New System.Windows.Forms.NumericUpDown
         Me.Label2 = New System.Windows.Forms.Label
@@ -89,14 +89,14 @@ Partial Class frmWSettings
         Me.OK_Button.Text = "OK"
         Me.OK_Button.UseVisualStyleBackColor = False
         '
-        'TextBox1
+        'txtWebServiceUrl
         '
-        Me.TextBox1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(177, Byte))
-        Me.TextBox1.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(64, Byte), Integer))
-        Me.TextBox1.Location = New System.Drawing.Point(12, 75)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(355, 21)
-        Me.TextBox1.TabIndex = 1
+        Me.txtWebServiceUrl.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(177, Byte))
+        Me.txtWebServiceUrl.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.txtWebServiceUrl.Location = New System.Drawing.Point(12, 75)
+        Me.txtWebServiceUrl.Name = "txtWebServiceUrl"
+        Me.txtWebServiceUrl.Size = New System.Drawing.Size(355, 21)
+        Me.txtWebServiceUrl.TabIndex = 1
         '
         'chkTimeout
         '
@@ -242,7 +242,7 @@ Partial Class frmWSettings
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.NumericTOUT)
         Me.Controls.Add(Me.chkTimeout)
-        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.txtWebServiceUrl)
         Me.Controls.Add(Me.TableLayoutPanel1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
         Me.MaximizeBox = False
@@ -264,7 +264,7 @@ Partial Class frmWSettings
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents OK_Button As System.Windows.Forms.Button
     Friend WithEvents Cancel_Button As System.Windows.Forms.Button
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtWebServiceUrl As System.Windows.Forms.TextBox
     Friend WithEvents chkTimeout As System.Windows.Forms.CheckBox
     Friend WithEvents NumericTOUT As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label2 As System.Windows.Forms.Label

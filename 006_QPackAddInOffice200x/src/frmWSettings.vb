@@ -24,8 +24,8 @@ Public Class frmWSettings
         Label_Version.Text = ""
         Label_Version.Visible = False
         Try
-            If String.IsNullOrEmpty(TextBox1.Text) Then Throw New Exception("WebService path is blank")
-            objWebService.Url = TextBox1.Text
+            If String.IsNullOrEmpty(txtWebServiceUrl.Text) Then Throw New Exception("WebService path is blank")
+            objWebService.Url = txtWebServiceUrl.Text
             Label_Version.Text = "Note! " & objWebService.About()
         Catch ex As Web.Services.Protocols.SoapException
             Label_Version.Text = "The WebService is not compatible with the ""Word Add-In"""
@@ -42,7 +42,7 @@ Public Class frmWSettings
     ''' <summary>
     ''' Hide a result that no longer matches the typed address.
     ''' </summary>
-    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
+    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtWebServiceUrl.TextChanged
         Label_Version.Text = ""
         Label_Version.Visible = False
     End Sub

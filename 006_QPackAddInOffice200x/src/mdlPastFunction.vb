@@ -80,14 +80,14 @@ Public Module mdlPastFunction
                 Dim ptrClipboard As IntPtr = GlobalLock(hClipboard)
                 Dim ui32Size As UInt32 = GlobalSize(hClipboard)
 
-                Dim btSize As Long = CLng(Fix(ui32Size))
+                Dim btSize As Long = ui32Size
                 ' GlobalSize gives the block size, which may exceed the data. The array also has
                 ' one extra element, so a size of 100 gives 101 bytes, and the string can end in
                 ' NUL characters.
                 Dim byteClip(btSize) As Byte
 
                 'Marshal.Copy(Source, Destination, Start Pointer, Length)
-                Marshal.Copy(ptrClipboard, byteClip, CLng(0), Fix(ui32Size))
+                Marshal.Copy(ptrClipboard, byteClip, 0, ui32Size)
                 ' A step that failed, such as a copy from a handle the clipboard no longer holds,
                 ' leaves its error number here.
                 Dim bCopied As Boolean = (Err.Number = 0)
