@@ -439,7 +439,7 @@ Err_:
         Dim oDataLayer As New cDataLayer
         Dim recPrjRef As ADODB.Recordset
         Dim sParamID As Integer
-        Dim recRefOend As New ADODB.Recordset
+        Dim recSourceParams As New ADODB.Recordset
         recPrjRef = New ADODB.Recordset
         Dim oTestParamVO As New cTestParamsVO
 
@@ -449,24 +449,24 @@ Err_:
         ' the current project's list. A missing one is created, and the list is re-read to get its
         ' ID.
         If lSourceProjectID <> oParams.gProjectID Then
-            recRefOend = oDataLayer.Get_TEST_PARAMS_byTestID(oParams, sourceID)
+            recSourceParams = oDataLayer.Get_TEST_PARAMS_byTestID(oParams, sourceID)
             If oErr.getNoOfErr > 0 Then GoTo Err_
 
             recPrjRef = oDataLayer.Get_PROJECT_TEST_PARAMS(oParams, oParams.gProjectID)
             If oErr.getNoOfErr > 0 Then GoTo Err_
-            Do While Not recRefOend.EOF()
-                recPrjRef.Filter = "Param_Name='" & recRefOend.Fields("Param_name").Value & "' And Ref_Table='" & recRefOend.Fields("Ref_Table").Value & "'"
+            Do While Not recSourceParams.EOF()
+                recPrjRef.Filter = "Param_Name='" & recSourceParams.Fields("Param_name").Value & "' And Ref_Table='" & recSourceParams.Fields("Ref_Table").Value & "'"
                 If recPrjRef.RecordCount > 0 Then
                     sParamID = recPrjRef.Fields("ID").Value
                 Else
-                    oTestParamVO.Parameter_Name = recRefOend.Fields("Param_name").Value
+                    oTestParamVO.Parameter_Name = recSourceParams.Fields("Param_name").Value
                     oTestParamVO.Project_id = oParams.gProjectID
-                    oTestParamVO.Ref_table_code = recRefOend.Fields("Ref_Table").Value
+                    oTestParamVO.Ref_table_code = recSourceParams.Fields("Ref_Table").Value
                     oDataLayer.Ins_PROJECT_TEST_PARAMS(oParams, oTestParamVO)
                     If oErr.getNoOfErr > 0 Then Exit Do
                     recPrjRef = oDataLayer.Get_PROJECT_TEST_PARAMS(oParams, oParams.gProjectID)
                     If oErr.getNoOfErr > 0 Then Exit Do
-                    recPrjRef.Filter = "Param_Name='" & recRefOend.Fields("Param_name").Value & "' And Ref_Table='" & recRefOend.Fields("Ref_Table").Value & "'"
+                    recPrjRef.Filter = "Param_Name='" & recSourceParams.Fields("Param_name").Value & "' And Ref_Table='" & recSourceParams.Fields("Ref_Table").Value & "'"
                     If recPrjRef.RecordCount > 0 Then sParamID = recPrjRef.Fields("ID").Value
                 End If
                 ' With bDuplicateSteps True, parameters are only matched or created, and nothing
@@ -476,7 +476,7 @@ Err_:
                     oDataLayer.Ins_TEST_PARAMS(oParams, newObjID, CStr(sParamID))
                     If oErr.getNoOfErr > 0 Then Exit Do
                 End If
-                recRefOend.MoveNext()
+                recSourceParams.MoveNext()
             Loop
         Else
             oDataLayer.Ins_Copied_TEST_PARAM(oParams, newObjID, sourceID, 0, sOnlyParamsIDs)
@@ -500,7 +500,7 @@ Err_:
         End If
 
         oDataLayer = Nothing
-        recRefOend = Nothing
+        recSourceParams = Nothing
         recPrjRef = Nothing
         oTestParamVO = Nothing
 
