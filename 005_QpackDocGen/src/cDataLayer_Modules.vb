@@ -32,12 +32,12 @@ Partial Friend Class cDataLayer
         On Error GoTo Handler
         Dim oRs As New ADODB.Recordset
         Dim sSql As String = ""
-        Dim sWithGG As String = ""
+        Dim sActionTypeCond As String = ""
 
         ObjID = ToIdList(ObjID)
 
         If sWithoutActionType <> "" Then
-            sWithGG = " and V.action_type<>'" & Replace(sWithoutActionType, "'", "''") & "' "
+            sActionTypeCond = " and V.action_type<>'" & Replace(sWithoutActionType, "'", "''") & "' "
         End If
 
         If Not selectedAllColumns Then
@@ -63,7 +63,7 @@ Partial Friend Class cDataLayer
             End If
         End If
 
-        sSql &= sWithGG
+        sSql &= sActionTypeCond
         sSql &= sQry
 
         oRs.CursorLocation = [ADODB].CursorLocationEnum.adUseClient
