@@ -637,8 +637,8 @@ Err_:
 
         sObjType = objVO.obj_type
         ' Status, assignee, process-flow parent and earned value defaults apply only to new items
-        ' (oldObjID 0) with bGetSpecialFlow set. The MRD application type uses the project as both
-        ' parents.
+        ' (oldObjID 0) with bGetSpecialFlow set. The MRD application type uses the project as
+        ' both parents.
         If oldObjID = 0 And bGetSpecialFlow = True Then
             If oParams.gApplicationType = APPLICATIONTYPE_MRD Then
                 lPFParentID = oParams.gProjectID

@@ -2193,18 +2193,18 @@ ErrHandler:
 
     Public Function Return_XML_Obj_ByFieldName(ByRef oErr As cErr, ByVal sFieldName As String, ByVal sFilterXML As String, Optional ByVal sPropertyName As String = "") As String
         On Error GoTo ErrHandler
-        Dim oPropertyNode As IXMLDOMNode
+        Dim oFilterNode As IXMLDOMNode
         Dim oXMLFilter As New MSXML2.DOMDocument
         Dim strGroup As String
         If sPropertyName <> "" Then
             If InStr(1, sFilterXML, "<Property Name=""" & sPropertyName & """>") > 0 Then
                 oXMLFilter.resolveExternals = False
                 oXMLFilter.loadXML(sFilterXML)
-                For Each oPropertyNode In oXMLFilter.selectNodes("/Filter/Property[@Name='" & sPropertyName & "']")
+                For Each oFilterNode In oXMLFilter.selectNodes("/Filter/Property[@Name='" & sPropertyName & "']")
                     If strGroup = "" Then
-                        strGroup = oPropertyNode.text
+                        strGroup = oFilterNode.text
                     Else
-                        strGroup = strGroup & "," & oPropertyNode.text
+                        strGroup = strGroup & "," & oFilterNode.text
                     End If
                 Next
             End If
@@ -2212,11 +2212,11 @@ ErrHandler:
             If InStr(1, sFilterXML, "<Field Name=""" & sFieldName & """>") > 0 Then
                 oXMLFilter.resolveExternals = False
                 oXMLFilter.loadXML(sFilterXML)
-                For Each oPropertyNode In oXMLFilter.selectNodes("/Filter/Field[@Name='" & sFieldName & "']/Search")
+                For Each oFilterNode In oXMLFilter.selectNodes("/Filter/Field[@Name='" & sFieldName & "']/Search")
                     If strGroup = "" Then
-                        strGroup = oPropertyNode.text
+                        strGroup = oFilterNode.text
                     Else
-                        strGroup = strGroup & "," & oPropertyNode.text
+                        strGroup = strGroup & "," & oFilterNode.text
                     End If
                 Next
             End If
@@ -2235,7 +2235,7 @@ ErrHandler:
             oErr.Push()
         End If
         oXMLFilter = Nothing
-        oPropertyNode = Nothing
+        oFilterNode = Nothing
     End Function '' - Return_XML_Obj_ByFieldName
 
     Private Function Get_Numeric_Or_Quoted(ByVal sValue As String) As String
